@@ -1,0 +1,11 @@
+using System.Windows.Forms;
+using System.Diagnostics.CodeAnalysis;
+
+namespace DorteRix.Controls.Bars {
+	/// <summary>
+	/// Modifier keys arrive separately from the key itself.
+	/// </summary>
+	internal interface IKeyPressOperation {
+		void Perform(Keys modifies, Keys key);
+	}
+}
