@@ -11,6 +11,12 @@ namespace DorteRix.Controls.Bars
 		Solid,
 		/// <summary>Background that fades between two colors.</summary>
 		Faded,
+		/// <summary>No background; the same value as None.</summary>
+		[System.ComponentModel.Browsable(false)]
+		Flat = None,
+		/// <summary>Solid color background; the same value as Solid.</summary>
+		[System.ComponentModel.Browsable(false)]
+		SingleColor = Solid,
 	}
 
 	#endregion

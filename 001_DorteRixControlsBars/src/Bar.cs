@@ -10,7 +10,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Drawing.Text;
 
-using DorteRix.Controls.BarsDesigners;
 
 namespace DorteRix.Controls.Bars
 {

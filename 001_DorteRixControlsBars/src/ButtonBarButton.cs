@@ -7,7 +7,6 @@ namespace DorteRix.Controls.Bars {
   using System.Security.Permissions;
   using System.Windows.Forms;
   using System.Xml.Schema;
-  using DorteRix.Utility;
 
   /// <summary>
   /// A button on a ButtonBar that can carry an image from three sources, join an exclusive check

@@ -152,7 +152,7 @@ namespace DorteRix.Controls.Bars
             int offset = 5;
             Point dropIndicatorStart;
             Point dropIndicatorEnd;
-            if (pButtonBar.Orientation == Orientation.Horizontal)
+            if (pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
             {
                 dropIndicatorStart = new Point(x, pButtonBar.ButtonBarBounds.Top + offset);
                 dropIndicatorEnd = new Point(x, pButtonBar.ButtonBarBounds.Bottom - offset);

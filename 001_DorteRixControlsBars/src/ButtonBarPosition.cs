@@ -13,6 +13,8 @@ namespace DorteRix.Controls.Bars
 		Left,
 		/// <summary>The button bar will be docked to the right.</summary>
 		Right,
+		/// <summary>The button bar is not docked to a side.</summary>
+		Unknown,
 	}
 
 	#endregion

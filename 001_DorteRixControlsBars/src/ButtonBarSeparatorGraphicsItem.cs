@@ -50,7 +50,7 @@ namespace DorteRix.Controls.Bars
             // A horizontal bar gets a vertical line at the horizontal centre of the bounds; a
             // vertical bar gets a horizontal line at the vertical centre. Example: bounds Left 10,
             // Right 16 give x = 13.
-            if (buttonBar.Orientation == System.Windows.Forms.Orientation.Horizontal)
+            if (buttonBar.Orientation == ButtonBarOrientation.Horizontal)
             {
                 this.pStartPoint = new Point((bounds.Left + bounds.Right) / 2, bounds.Top);
                 this.pEndPoint = new Point((bounds.Left + bounds.Right) / 2, bounds.Bottom);

@@ -189,7 +189,7 @@ namespace DorteRix.Controls.Bars
 				Point secondPoint = graphicsItem.EndPoint;
 
 				// The points are on the edge so we need to offset the points to the left or up
-				if (this.pButtonBar.Orientation == Orientation.Horizontal)
+				if (this.pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 				{
 					// Horizontal bars get a dark line one pixel left of the white line and another
 					// one pixel right, giving an etched look three pixels wide.
@@ -207,7 +207,7 @@ namespace DorteRix.Controls.Bars
 				Point fourthPoint = graphicsItem.EndPoint;
 
 				// The points are on the edge so we need to offset the points to the right or down
-				if (this.pButtonBar.Orientation == Orientation.Horizontal)
+				if (this.pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 				{
 					thirdPoint.Offset(1, 0);
 					fourthPoint.Offset(1, 0);
@@ -240,7 +240,7 @@ namespace DorteRix.Controls.Bars
 				graphics,
 				this.pChevronRectangle,
 				graphicsItem.ForeColor.CurrentColor,
-				this.pButtonBar.Orientation == Orientation.Horizontal ? Orientation.Vertical : Orientation.Horizontal);
+				this.pButtonBar.Orientation == ButtonBarOrientation.Horizontal ? Orientation.Bottom : Orientation.Right);
 		}
 
 		#endregion
@@ -373,7 +373,7 @@ namespace DorteRix.Controls.Bars
 			}
 
 			// Offset the rectangle
-			if (this.pButtonBar.Orientation == Orientation.Horizontal)
+			if (this.pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 			{
 				// Include top and bottom borders
 				if (isSubButton)
@@ -559,7 +559,7 @@ namespace DorteRix.Controls.Bars
 			Rectangle rectangle;
 
 			// Offset the rectangle
-			if (this.pButtonBar.Orientation == Orientation.Horizontal)
+			if (this.pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 			{
 				// Include top and bottom borders
 				if (isSubButton)
@@ -676,7 +676,7 @@ namespace DorteRix.Controls.Bars
 			graphics.PixelOffsetMode = PixelOffsetMode.None;
 
 			// Draw the appropriate border based on docking location
-			if (this.pButtonBar.Orientation == Orientation.Horizontal)
+			if (this.pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 			{
 				// Work out points
 				int leftHandPoint = graphicsItem.Bounds.Left;

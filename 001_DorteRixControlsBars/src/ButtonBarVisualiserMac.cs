@@ -6,8 +6,6 @@ using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 
 using DorteRix.Controls;
-using DorteRix.Controls.Common;
-using DorteRix.Controls.CustomDrawing;
 
 #endregion
 namespace DorteRix.Controls.Bars
@@ -227,7 +225,7 @@ namespace DorteRix.Controls.Bars
 
             // Horizontal bars point the chevron left, vertical bars point it down.
             Orientation orientation = pButtonBar.Orientation == ButtonBarOrientation.Horizontal ? Orientation.Left :
-                Orientation.Down;
+                Orientation.Bottom;
 
             DrawingUtilities.DrawChevron(graphics, pChevronRectangle, graphicsItem.ForeColor.CurrentColor, orientation);
         }

@@ -209,7 +209,7 @@ namespace DorteRix.Controls.Bars {
       // The chevron opacity never falls below 80, so it stays visible while the indicator
       // background is idle.
       int opacity = System.Math.Max(80, graphicsItem.BackColor.CurrentOpacity);
-      Orientation chevronOrientation = pButtonBar.Orientation == System.Windows.Forms.Orientation.Horizontal ? Orientation.Right : Orientation.Down;
+      Orientation chevronOrientation = pButtonBar.Orientation == ButtonBarOrientation.Horizontal ? Orientation.Right : Orientation.Bottom;
       DrawingUtilities.DrawChevron(graphics, pChevronRectangle, Color.FromArgb(opacity, Color.Black), chevronOrientation);
     }
 

@@ -178,7 +178,7 @@ namespace DorteRix.Controls.Bars
 
 			if (pButtonBar.BackColor != Color.Transparent)
 			{
-				if (pButtonBar.Orientation == Orientation.Vertical)
+				if (pButtonBar.Orientation == ButtonBarOrientation.Vertical)
 				{
 					// A dark line with a white line offset by 1 pixel gives an etched look. The
 					// end points are pulled in so the line stays clear of the edges.
@@ -216,7 +216,7 @@ namespace DorteRix.Controls.Bars
 		{
 			DrawGraphicsItem(graphics, false, false, graphicsItem.BackColor, graphicsItem);
 
-			Orientation orientation = pButtonBar.Orientation == Orientation.Vertical ? Orientation.Vertical : Orientation.Horizontal;
+			Orientation orientation = pButtonBar.Orientation == ButtonBarOrientation.Vertical ? Orientation.Bottom : Orientation.Right;
 			DrawingUtilities.DrawChevron(graphics, pChevronRectangle, pButtonBar.ForeColor, orientation);
 		}
 		#endregion

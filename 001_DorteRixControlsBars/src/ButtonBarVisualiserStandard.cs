@@ -175,7 +175,7 @@ namespace DorteRix.Controls.Bars
                 Point startPoint = graphicsItem.StartPoint;
                 Point endPoint = graphicsItem.EndPoint;
 
-                if (pButtonBar.Orientation == System.Windows.Forms.Orientation.Horizontal)
+                if (pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
                 {
                     startPoint.Offset(0, offset);
                     endPoint.Offset(0, -offset);
@@ -207,9 +207,9 @@ namespace DorteRix.Controls.Bars
         public void DrawOverflowIndicator(Graphics graphics, ButtonBarOverflowIndicatorGraphicsItem graphicsItem)
         {
             DrawGraphicsItem(graphics, false, graphicsItem.BackColor, graphicsItem);
-            Orientation direction = pButtonBar.Orientation == System.Windows.Forms.Orientation.Horizontal
+            Orientation direction = pButtonBar.Orientation == ButtonBarOrientation.Horizontal
                 ? Orientation.Right
-                : Orientation.Down;
+                : Orientation.Bottom;
             DrawingUtilities.DrawChevron(graphics, pChevronRectangle, Color.Black, direction);
         }
 
@@ -266,7 +266,7 @@ namespace DorteRix.Controls.Bars
             // The first and last 10 pixels blend quickly, and the middle changes more slowly. For
             // a 40-pixel bar, the positions are 0, 0.25, 0.75 and 1. A bar thinner than 20 pixels
             // gives positions that are not increasing.
-            float sizeFactor = 10f / (pButtonBar.Orientation == System.Windows.Forms.Orientation.Horizontal
+            float sizeFactor = 10f / (pButtonBar.Orientation == ButtonBarOrientation.Horizontal
                 ? bounds.Height
                 : bounds.Width);
 

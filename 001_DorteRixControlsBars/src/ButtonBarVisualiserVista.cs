@@ -253,9 +253,9 @@ namespace DorteRix.Controls.Bars
 
 			// The chevron points across the bar, so a horizontal bar gets a vertically oriented
 			// chevron.
-			Orientation chevronOrientation = (pButtonBar.Orientation == Orientation.Horizontal)
-				? Orientation.Vertical
-				: Orientation.Horizontal;
+			Orientation chevronOrientation = (pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
+				? Orientation.Bottom
+				: Orientation.Right;
 			DrawingUtilities.DrawChevron(
 				graphics,
 				pChevronRectangle,
@@ -409,7 +409,7 @@ namespace DorteRix.Controls.Bars
 			// For horizontal bars the gradient spans the bar's full height, so the button shading
 			// lines up with the toolbar background. Right and Bottom are passed where Rectangle
 			// expects width and height, which makes the gradient larger than the bar.
-			if (pButtonBar.Orientation == Orientation.Horizontal)
+			if (pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 				bounds = new Rectangle(buttonBounds.Left, pButtonBar.ButtonBarBounds.Top,
 					buttonBounds.Right, pButtonBar.ButtonBarBounds.Bottom);
 			else

@@ -3,8 +3,6 @@
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 using DorteRix.Controls;
-using DorteRix.Controls.Common;
-using DorteRix.Controls.CustomDrawing;
 
 #endregion
 namespace DorteRix.Controls.Bars

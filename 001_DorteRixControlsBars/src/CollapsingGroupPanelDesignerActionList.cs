@@ -2,7 +2,6 @@ using System.Windows.Forms;
 using System.Windows.Forms.Design;
 using System.ComponentModel;
 using System.ComponentModel.Design;
-using DorteRix.Controls.Bars.Designer;
 
 namespace DorteRix.Controls.Bars {
 

@@ -3,7 +3,6 @@ using System.Drawing;
 using System.Collections;
 using System.Windows.Forms;
 
-using DorteRix.Controls.Resources;
 
 namespace DorteRix.Controls.Bars {
     internal class CollapsingGroupPanelLayoutManager {

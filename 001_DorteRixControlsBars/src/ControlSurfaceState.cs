@@ -15,6 +15,10 @@ namespace DorteRix.Controls.Bars
 		Pressed,
 		/// <summary>Control surface is checked.</summary>
 		Checked,
+		/// <summary>Control surface is in its idle state; the same value as Cold.</summary>
+		Normal = Cold,
+		/// <summary>Part of a split item whose sibling part is hot; drawn as Active.</summary>
+		Default = Active,
 	}
 
 	#endregion

@@ -16,7 +16,7 @@ namespace DorteRix.Controls.Bars
 
         object pCurrentGlyph;
 
-        object pCurrentGlyphCursor;
+        Cursor pCurrentGlyphCursor;
 
         Adorner pAdorner;
 
@@ -39,7 +39,7 @@ namespace DorteRix.Controls.Bars
             set { pCurrentGlyph = value; }
         }
 
-        public object CurrentGlyphCursor
+        public Cursor CurrentGlyphCursor
         {
             get { return pCurrentGlyphCursor; }
             set { pCurrentGlyphCursor = value; }

@@ -8,6 +8,9 @@ namespace DorteRix.Controls.Bars
   /// </summary>
   internal interface ITaskBarVisualiser
   {
+    /// <summary>
+    /// Lays out the panel inside bounds and returns the size it needs.
+    /// </summary>
     //	Calculates the layout within the given bounds.
     //	Returns the size of the layout.
     //

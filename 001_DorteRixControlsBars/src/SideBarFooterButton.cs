@@ -70,7 +70,7 @@ namespace DorteRix.Controls.Bars
                 graphics.SmoothingMode = SmoothingMode.None;
 
                 // draw background
-                if ((this.BackColor.State != ControlInteractionState.Normal) || (this.BackColor.BusyWithTransition))
+                if ((this.BackColor.State != ControlSurfaceState.Normal) || (this.BackColor.BusyWithTransition))
                 {
                     // The background is painted only while hot, pressed or fading, so a normal
                     // idle button shows the side bar behind it.

@@ -5,8 +5,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 
 using DorteRix.Controls;
-using DorteRix.Controls.Common;
-using DorteRix.Controls.CustomDrawing;
 
 #endregion
 namespace DorteRix.Controls.Bars

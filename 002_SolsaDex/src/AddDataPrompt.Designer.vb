@@ -25,18 +25,18 @@ Partial Class AddDataPrompt
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(AddDataPrompt))
         Me.chkCheckForDuplicates = New DevComponents.DotNetBar.Controls.CheckBoxX()
-        Me.cboGridPK = New PeopleRes.SharedControls.PRCombobox()
-        Me.cboMergeOption = New PeopleRes.SharedControls.PRComboboxButtonNew()
+        Me.cboGridPK = New BrareNex.SharedControls.PRCombobox()
+        Me.cboMergeOption = New BrareNex.SharedControls.PRComboboxButtonNew()
         Me.LabelX1 = New DevComponents.DotNetBar.LabelX()
         Me.LabelX4 = New DevComponents.DotNetBar.LabelX()
         Me.LabelX5 = New DevComponents.DotNetBar.LabelX()
-        Me.cboSourcePK = New PeopleRes.SharedControls.PRComboboxExt()
+        Me.cboSourcePK = New BrareNex.SharedControls.PRComboboxExt()
         Me.chkCheckForDuplicatesNew = New DevComponents.DotNetBar.Controls.CheckBoxX()
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.btnImportNow = New PeopleRes.SharedControls.DialogButton()
-        Me.btnOk = New PeopleRes.SharedControls.DialogButton()
-        Me.btnCancel = New PeopleRes.SharedControls.DialogButton()
-        Me.DbConnectionControl1 = New PeopleRes.SharedControls.dbConnectionControl()
+        Me.btnImportNow = New BrareNex.SharedControls.DialogButton()
+        Me.btnOk = New BrareNex.SharedControls.DialogButton()
+        Me.btnCancel = New BrareNex.SharedControls.DialogButton()
+        Me.DbConnectionControl1 = New BrareNex.SharedControls.dbConnectionControl()
         CType(Me.cboGridPK,System.ComponentModel.ISupportInitialize).BeginInit
         CType(Me.cboSourcePK,System.ComponentModel.ISupportInitialize).BeginInit
         Me.Panel1.SuspendLayout
@@ -134,7 +134,7 @@ Partial Class AddDataPrompt
         '
         Me.btnImportNow.AllowResize = true
         Me.btnImportNow.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
-        Me.btnImportNow.ButtonType = PeopleRes.SharedControls.DialogButton.ButtonTypeEnum.btnLeftArrow
+        Me.btnImportNow.ButtonType = BrareNex.SharedControls.DialogButton.ButtonTypeEnum.Back
         Me.btnImportNow.Location = New System.Drawing.Point(396, 7)
         Me.btnImportNow.Name = "btnImportNow"
         Me.btnImportNow.Size = New System.Drawing.Size(110, 28)
@@ -145,7 +145,7 @@ Partial Class AddDataPrompt
         '
         Me.btnOk.AllowResize = true
         Me.btnOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
-        Me.btnOk.ButtonType = PeopleRes.SharedControls.DialogButton.ButtonTypeEnum.btnOK
+        Me.btnOk.ButtonType = BrareNex.SharedControls.DialogButton.ButtonTypeEnum.buttonOk
         Me.btnOk.Location = New System.Drawing.Point(512, 7)
         Me.btnOk.Name = "btnOk"
         Me.btnOk.Size = New System.Drawing.Size(110, 28)
@@ -155,7 +155,7 @@ Partial Class AddDataPrompt
         'btnCancel
         '
         Me.btnCancel.AllowResize = true
-        Me.btnCancel.ButtonType = PeopleRes.SharedControls.DialogButton.ButtonTypeEnum.btnCancel
+        Me.btnCancel.ButtonType = BrareNex.SharedControls.DialogButton.ButtonTypeEnum.buttonCancel
         Me.btnCancel.Location = New System.Drawing.Point(8, 7)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(110, 28)
@@ -167,10 +167,10 @@ Partial Class AddDataPrompt
         Me.DbConnectionControl1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
         Me.DbConnectionControl1.BackColor = System.Drawing.Color.Transparent
-        Me.DbConnectionControl1.Connection = CType(resources.GetObject("DbConnectionControl1.Connection"),PeopleRes.Libraries.dbConnection)
+        Me.DbConnectionControl1.Connection = CType(resources.GetObject("DbConnectionControl1.Connection"),BrareNex.Libraries.dbConnection)
         Me.DbConnectionControl1.ConnectionString = ""
         Me.DbConnectionControl1.ControlLeft = 114
-        Me.DbConnectionControl1.DataSourceType = PeopleRes.Libraries.DataSourceTypeEnum.Database
+        Me.DbConnectionControl1.DataSourceType = BrareNex.Libraries.DataSourceTypeEnum.Sql
         Me.DbConnectionControl1.Location = New System.Drawing.Point(12, 8)
         Me.DbConnectionControl1.MinimumSize = New System.Drawing.Size(440, 78)
         Me.DbConnectionControl1.Name = "DbConnectionControl1"
@@ -205,16 +205,16 @@ Partial Class AddDataPrompt
 
 End Sub
     Friend WithEvents chkCheckForDuplicates As DevComponents.DotNetBar.Controls.CheckBoxX
-    Friend WithEvents cboGridPK As PeopleRes.SharedControls.PRCombobox
-    Friend WithEvents cboMergeOption As PeopleRes.SharedControls.PRComboboxButtonNew
+    Friend WithEvents cboGridPK As BrareNex.SharedControls.PRCombobox
+    Friend WithEvents cboMergeOption As BrareNex.SharedControls.PRComboboxButtonNew
     Friend WithEvents LabelX1 As DevComponents.DotNetBar.LabelX
     Friend WithEvents LabelX4 As DevComponents.DotNetBar.LabelX
     Friend WithEvents LabelX5 As DevComponents.DotNetBar.LabelX
-    Friend WithEvents cboSourcePK As PeopleRes.SharedControls.PRComboboxExt
+    Friend WithEvents cboSourcePK As BrareNex.SharedControls.PRComboboxExt
     Friend WithEvents chkCheckForDuplicatesNew As DevComponents.DotNetBar.Controls.CheckBoxX
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents btnImportNow As PeopleRes.SharedControls.DialogButton
-    Friend WithEvents btnOk As PeopleRes.SharedControls.DialogButton
-    Friend WithEvents btnCancel As PeopleRes.SharedControls.DialogButton
-    Friend WithEvents DbConnectionControl1 As PeopleRes.SharedControls.dbConnectionControl
+    Friend WithEvents btnImportNow As BrareNex.SharedControls.DialogButton
+    Friend WithEvents btnOk As BrareNex.SharedControls.DialogButton
+    Friend WithEvents btnCancel As BrareNex.SharedControls.DialogButton
+    Friend WithEvents DbConnectionControl1 As BrareNex.SharedControls.dbConnectionControl
 End Class

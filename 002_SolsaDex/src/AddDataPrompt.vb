@@ -1,5 +1,5 @@
-Imports PeopleRes.Libraries
-Imports PeopleRes.SharedControls
+Imports BrareNex.Libraries
+Imports BrareNex.SharedControls
 
 Friend Class AddDataPrompt
     Inherits System.Windows.Forms.Form

@@ -1,0 +1,269 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Globalization;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using DorteRix.Common.Licensing;
+using Xunit;
+
+namespace DorteRix.Controls.Bars.Tests
+{
+   /// <summary>
+   /// The licence rules: key layout, trial days, the provider's refusals and what each licensed
+   /// control does when no key is there. No test key here is one the provider accepts.
+   /// </summary>
+   public class LicensingTests
+   {
+      #region Helpers
+
+      /// <summary>
+      /// A context that hands out one saved key and records a key saved into it.
+      /// </summary>
+      private class KeyContext : LicenseContext
+      {
+         private readonly string pKey;
+         private readonly LicenseUsageMode pMode;
+
+         public KeyContext(string key, LicenseUsageMode mode)
+         {
+            pKey = key;
+            pMode = mode;
+         }
+
+         public string SavedKey { get; private set; }
+
+         public override LicenseUsageMode UsageMode
+         {
+            get { return pMode; }
+         }
+
+         public override string GetSavedLicenseKey(Type type, Assembly resourceAssembly)
+         {
+            return pKey;
+         }
+
+         public override void SetSavedLicenseKey(Type type, string key)
+         {
+            SavedKey = key;
+         }
+      }
+
+      /// <summary>
+      /// Lays out a key as <see cref="DorteRixLicense"/> reads it.
+      /// </summary>
+      private static string Key(char kind, string productCode, string releaseDate, string identifier)
+      {
+         return kind + productCode.PadRight(12) + releaseDate.PadRight(6) + identifier.PadRight(5);
+      }
+
+      private static string Date(int daysFromToday)
+      {
+         return DateTime.Today.AddDays(daysFromToday).ToString("yyMMdd", CultureInfo.InvariantCulture);
+      }
+
+      /// <summary>
+      /// Runs an action while a timer closes every exception report that opens, and returns the
+      /// details text of each report closed.
+      /// </summary>
+      private static List<string> CloseReportsDuring(Action action)
+      {
+         List<string> reports = new List<string>();
+         using (Timer timer = new Timer())
+         {
+            timer.Interval = 50;
+            timer.Tick += delegate
+            {
+               List<Form> open = new List<Form>();
+               foreach (Form form in Application.OpenForms)
+                  open.Add(form);
+               foreach (Form form in open)
+               {
+                  if (form is ExceptionReportingDialog)
+                  {
+                     reports.Add(form.Controls.Find("textBoxDetails", false)[0].Text);
+                     form.Close();
+                  }
+               }
+            };
+            timer.Start();
+            action();
+            timer.Stop();
+         }
+         return reports;
+      }
+
+      #endregion
+
+      #region Key layout and trial days
+
+      [Fact]
+      public void KeyIsReadByPosition()
+      {
+         DorteRixLicense release = new DorteRixLicense(Key('R', "ICBARS", "070401", "AB12"));
+         Assert.False(release.IsTrial);
+         Assert.Equal("ICBARS", release.ProductCode);
+         Assert.Equal("070401", release.ReleaseDate);
+         Assert.Equal("AB12", release.Identifier);
+         Assert.Equal(0, release.TrailDays);
+
+         // Any first character other than 'R' makes a trial, whose days count from its release
+         // date.
+         DorteRixLicense trial = new DorteRixLicense(Key('T', "OTHER", Date(-10), "X"));
+         Assert.True(trial.IsTrial);
+         Assert.Equal("OTHER", trial.ProductCode);
+         Assert.Equal(LicenseCore.TrialPeriod - 10, trial.TrailDays);
+      }
+
+      [Fact]
+      public void KeyShorterThanLayoutThrows()
+      {
+         Assert.Throws<ArgumentOutOfRangeException>(() => new DorteRixLicense("RICBARS     070401"));
+         Assert.Throws<IndexOutOfRangeException>(() => new DorteRixLicense(""));
+         Assert.Throws<NullReferenceException>(() => new DorteRixLicense(null));
+      }
+
+      public static IEnumerable<object[]> TrialDates()
+      {
+         int period = LicenseCore.TrialPeriod;
+         yield return new object[] { 0, period };
+         yield return new object[] { -1, period - 1 };
+         yield return new object[] { -(period - 1), 1 };
+         yield return new object[] { -period, 0 };
+         yield return new object[] { -400, 0 };
+         // A release date in the future does not lengthen the trial.
+         yield return new object[] { 365, period };
+      }
+
+      [Theory]
+      [MemberData(nameof(TrialDates))]
+      public void TrialDaysCountFromReleaseDate(int releaseDaysFromToday, int expected)
+      {
+         Assert.Equal(expected, LicenseCore.GetTrailDays("ICBARS", Date(releaseDaysFromToday)));
+      }
+
+      [Theory]
+      [InlineData("ICBARS", "070401")]
+      [InlineData("ICBARS", "")]
+      [InlineData("ICBARS", "13xx01")]
+      [InlineData("ICBARS", null)]
+      [InlineData("", "TODAY")]
+      [InlineData(null, "TODAY")]
+      public void TrialDaysAreZeroForOldOrUnreadableInput(string productCode, string releaseDate)
+      {
+         if (releaseDate == "TODAY")
+            releaseDate = Date(0);
+         Assert.Equal(0, LicenseCore.GetTrailDays(productCode, releaseDate));
+      }
+
+      #endregion
+
+      #region Provider
+
+      public static IEnumerable<object[]> RefusedKeys()
+      {
+         // no saved key
+         yield return new object[] { null };
+         yield return new object[] { "" };
+         // too short for the layout
+         yield return new object[] { "RICBARS     070401" };
+         // wrong product code
+         yield return new object[] { Key('R', "ICBAR", "070401", "A1") };
+         yield return new object[] { Key('R', "OTHER", "070401", "A1") };
+         // wrong release date
+         yield return new object[] { Key('R', "ICBARS", "070402", "A1") };
+         yield return new object[] { Key('R', "ICBARS", Date(0), "A1") };
+         // trial of this release: its period is over
+         yield return new object[] { Key('T', "ICBARS", "070401", "A1") };
+         // trial with days left, but for another release
+         yield return new object[] { Key('T', "ICBARS", Date(0), "A1") };
+      }
+
+      [Theory]
+      [MemberData(nameof(RefusedKeys))]
+      public void ProviderRefusesKeyNotMatchingTheProduct(string key)
+      {
+         ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
+
+         foreach (Type type in new[] { typeof(ButtonBar), typeof(SideBar), typeof(TaskBar), typeof(SuperPanel), typeof(CommandButton), typeof(CommandLink) })
+         {
+            Assert.Null(provider.GetLicense(new KeyContext(key, LicenseUsageMode.Runtime), type, null, true));
+            Assert.Null(provider.GetLicense(new KeyContext(key, LicenseUsageMode.Runtime), type, null, false));
+         }
+      }
+
+      [Fact]
+      public void ProviderRefusesTypeWithoutProductInformation()
+      {
+         // The abstract bases and subclasses carry no product information.
+         ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
+         Assert.Null(provider.GetLicense(new KeyContext(Key('R', "", "", "A1"), LicenseUsageMode.Runtime), typeof(Bar), null, false));
+         Assert.Null(provider.GetLicense(new KeyContext(Key('T', "", Date(0), "A1"), LicenseUsageMode.Runtime), typeof(CommandItem), null, false));
+      }
+
+      [Fact]
+      public void ProviderAtDesignTimeReadsLicenceFileNotSavedKey()
+      {
+         // At design time the key comes from <type>.lic beside the assembly; there is none, so a
+         // saved key is not consulted and nothing is saved.
+         ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
+         Assert.False(File.Exists(Path.Combine(Path.GetDirectoryName(typeof(ButtonBar).Assembly.Location), typeof(ButtonBar).FullName + ".lic")));
+
+         KeyContext context = new KeyContext(Key('T', "ICBARS", Date(0), "A1"), LicenseUsageMode.Designtime);
+         Assert.Null(provider.GetLicense(context, typeof(ButtonBar), null, false));
+         Assert.Null(context.SavedKey);
+      }
+
+      [Fact]
+      public void ValidateWithoutKeyThrowsLicenseException()
+      {
+         LicenseException exception = Assert.Throws<LicenseException>(() => LicenseManager.Validate(typeof(ButtonBar)));
+         Assert.Equal(typeof(ButtonBar), exception.LicensedType);
+      }
+
+      #endregion
+
+      #region Licensed controls without a key
+
+      [Theory]
+      [InlineData(typeof(ButtonBar))]
+      [InlineData(typeof(SideBar))]
+      [InlineData(typeof(CommandButton))]
+      [InlineData(typeof(CommandLink))]
+      public void ControlConstructionThrowsLicenseException(Type type)
+      {
+         TargetInvocationException exception = Assert.Throws<TargetInvocationException>(() => Activator.CreateInstance(type));
+         LicenseException licenseException = Assert.IsType<LicenseException>(exception.InnerException);
+         Assert.Equal(type, licenseException.LicensedType);
+      }
+
+      [Fact]
+      public void TaskBarReportsLicenseExceptionAndHasNoLicence()
+      {
+         TaskBar taskBar = null;
+         List<string> reports = CloseReportsDuring(() => taskBar = new TaskBar());
+
+         Assert.NotNull(taskBar);
+         Assert.Null(taskBar.License);
+         Assert.Single(reports);
+         Assert.Contains(typeof(LicenseException).FullName, reports[0]);
+         CloseReportsDuring(() => taskBar.Dispose());
+      }
+
+      [Fact]
+      public void SuperPanelReportsLicenseExceptionAndHasNoLicence()
+      {
+         SuperPanel superPanel = null;
+         List<string> reports = CloseReportsDuring(() => superPanel = new SuperPanel());
+
+         Assert.NotNull(superPanel);
+         Assert.Null(superPanel.License);
+         Assert.Single(reports);
+         Assert.Contains(typeof(LicenseException).FullName, reports[0]);
+         CloseReportsDuring(() => superPanel.Dispose());
+      }
+
+      #endregion
+   }
+}
