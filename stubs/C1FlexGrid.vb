@@ -166,7 +166,7 @@ Namespace C1.Win.C1FlexGrid
                 End With
             Next
             pView.RowHeadersVisible = (Fixed > 0)
-            Dim ViewRows As Integer = If(ViewCols > 0, pRows.Count - 1, 0)
+            Dim ViewRows As Integer = If(ViewCols > 0, Math.Max(0, pRows.Count - 1), 0)
             If pView.RowCount <> ViewRows Then pView.RowCount = ViewRows
 
             ' The cursor stays on its cell, or the nearest one left, or else goes to the first cell.
@@ -318,9 +318,14 @@ Namespace C1.Win.C1FlexGrid
             If Changed AndAlso r >= 0 AndAlso c >= 0 Then RaiseEvent RowColChange(Me, EventArgs.Empty)
         End Sub
 
-        ''' <summary>Takes the cursor from the view after the user (or the view itself) moved it.</summary>
+        ''' <summary>
+        ''' Takes the cursor from the view after the user (or the view itself) moved it. The view
+        ''' drops its current cell for a moment when its window is made; that is not a move while the
+        ''' cursor's cell is still shown.
+        ''' </summary>
         Private Sub SyncCursor()
             If pMoving Then Exit Sub
+            If pView.CurrentCell Is Nothing AndAlso InView(pRow, pCol) Then Exit Sub
             Dim r As Integer = -1
             Dim c As Integer = -1
             If pView.CurrentCell IsNot Nothing Then
@@ -360,11 +365,14 @@ Namespace C1.Win.C1FlexGrid
 
         ''' <summary>Del deletes the rows of the selection, raising AfterDeleteRow for each.</summary>
         Public Property AllowDelete As Boolean = False
-        Public Property AllowDragging As AllowDraggingEnum = AllowDraggingEnum.Columns
+        ''' <summary>Held only: rows and columns are not dragged.</summary>
+        Public Property AllowDragging As AllowDraggingEnum = AllowDraggingEnum.None
+        ''' <summary>Held only.</summary>
         Public Property ClipboardCopyMode As ClipboardCopyModeEnum = ClipboardCopyModeEnum.None
+        ''' <summary>Held only.</summary>
         Public Property VisualStyle As VisualStyle = VisualStyle.Custom
 
-        ''' <summary>Ctrl+C copies the selected cells.</summary>
+        ''' <summary>Ctrl+C copies the selected cells (the view's own copy); there is no paste.</summary>
         Public Property AutoClipboard As Boolean
             Get
                 Return pAutoClipboard

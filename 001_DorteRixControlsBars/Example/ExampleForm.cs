@@ -22,6 +22,7 @@ namespace DorteRix.Controls.Bars.Example
       private CommandButton commandButton1;
       private CommandLink commandLink1;
       private SuperPanel superPanel1;
+      private CollapsingGroupPanel collapsingGroupPanel1;
 
       public ExampleForm()
       {
@@ -43,6 +44,7 @@ namespace DorteRix.Controls.Bars.Example
          this.commandButton1 = new CommandButton();
          this.commandLink1 = new CommandLink();
          this.superPanel1 = new SuperPanel();
+         this.collapsingGroupPanel1 = new CollapsingGroupPanel();
          this.SuspendLayout();
 
          this.buttonBar1.Dock = DockStyle.Top;
@@ -79,7 +81,13 @@ namespace DorteRix.Controls.Bars.Example
          this.superPanel1.Size = new Size(340, 120);
          this.superPanel1.Name = "superPanel1";
 
-         this.ClientSize = new Size(600, 380);
+         this.collapsingGroupPanel1.Location = new Point(220, 350);
+         this.collapsingGroupPanel1.Size = new Size(340, 120);
+         this.collapsingGroupPanel1.Name = "collapsingGroupPanel1";
+         this.collapsingGroupPanel1.HeaderText = "Details";
+
+         this.ClientSize = new Size(600, 490);
+         this.Controls.Add(this.collapsingGroupPanel1);
          this.Controls.Add(this.superPanel1);
          this.Controls.Add(this.commandLink1);
          this.Controls.Add(this.commandButton1);

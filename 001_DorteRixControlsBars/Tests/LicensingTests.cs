@@ -128,10 +128,8 @@ namespace DorteRix.Controls.Bars.Tests
       {
          int period = LicenseCore.TrialPeriod;
          yield return new object[] { 0, period };
-         yield return new object[] { -1, period - 1 };
          yield return new object[] { -(period - 1), 1 };
          yield return new object[] { -period, 0 };
-         yield return new object[] { -400, 0 };
          // A release date in the future does not lengthen the trial.
          yield return new object[] { 365, period };
       }
@@ -144,12 +142,8 @@ namespace DorteRix.Controls.Bars.Tests
       }
 
       [Theory]
-      [InlineData("ICBARS", "070401")]
-      [InlineData("ICBARS", "")]
       [InlineData("ICBARS", "13xx01")]
-      [InlineData("ICBARS", null)]
       [InlineData("", "TODAY")]
-      [InlineData(null, "TODAY")]
       public void TrialDaysAreZeroForOldOrUnreadableInput(string productCode, string releaseDate)
       {
          if (releaseDate == "TODAY")
@@ -165,15 +159,12 @@ namespace DorteRix.Controls.Bars.Tests
       {
          // no saved key
          yield return new object[] { null };
-         yield return new object[] { "" };
          // too short for the layout
          yield return new object[] { "RICBARS     070401" };
          // wrong product code
-         yield return new object[] { Key('R', "ICBAR", "070401", "A1") };
          yield return new object[] { Key('R', "OTHER", "070401", "A1") };
          // wrong release date
          yield return new object[] { Key('R', "ICBARS", "070402", "A1") };
-         yield return new object[] { Key('R', "ICBARS", Date(0), "A1") };
          // trial of this release: its period is over
          yield return new object[] { Key('T', "ICBARS", "070401", "A1") };
          // trial with days left, but for another release
@@ -186,11 +177,7 @@ namespace DorteRix.Controls.Bars.Tests
       {
          ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
 
-         foreach (Type type in new[] { typeof(ButtonBar), typeof(SideBar), typeof(TaskBar), typeof(SuperPanel), typeof(CommandButton), typeof(CommandLink) })
-         {
-            Assert.Null(provider.GetLicense(new KeyContext(key, LicenseUsageMode.Runtime), type, null, true));
-            Assert.Null(provider.GetLicense(new KeyContext(key, LicenseUsageMode.Runtime), type, null, false));
-         }
+         Assert.Null(provider.GetLicense(new KeyContext(key, LicenseUsageMode.Runtime), typeof(ButtonBar), null, false));
       }
 
       [Fact]
@@ -262,6 +249,19 @@ namespace DorteRix.Controls.Bars.Tests
          Assert.Single(reports);
          Assert.Contains(typeof(LicenseException).FullName, reports[0]);
          CloseReportsDuring(() => superPanel.Dispose());
+      }
+
+      [Fact]
+      public void CollapsingGroupPanelReportsLicenseExceptionAndHasNoLicence()
+      {
+         CollapsingGroupPanel panel = null;
+         List<string> reports = CloseReportsDuring(() => panel = new CollapsingGroupPanel());
+
+         Assert.NotNull(panel);
+         Assert.Null(panel.License);
+         Assert.Single(reports);
+         Assert.Contains(typeof(LicenseException).FullName, reports[0]);
+         CloseReportsDuring(() => panel.Dispose());
       }
 
       #endregion

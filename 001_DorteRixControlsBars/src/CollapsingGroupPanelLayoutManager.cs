@@ -247,9 +247,9 @@ namespace DorteRix.Controls.Bars {
 
             pPanelBounds = new Rectangle(pPanel.Padding.Left, pPanel.Padding.Top, pPanel.Width - pPanel.Padding.Horizontal, pPanel.Height - pPanel.Padding.Vertical);
 
-            // A vertically collapsed panel draws only a rotated header filling the whole area.
+            // A horizontally collapsed panel draws only a rotated header filling the whole area.
             // Header line, footer and body rectangles keep their previous values.
-            if (pPanel.Collapsed && pPanel.CollapseDirection == CollapseDirection.Vertical) {
+            if (pPanel.Collapsed && pPanel.CollapseDirection == CollapseDirection.Horizontal) {
 
                 LayoutVerticalCollapsedHeader();
 

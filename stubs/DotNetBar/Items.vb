@@ -113,6 +113,7 @@ Namespace DevComponents.DotNetBar
             view.Size = view.PreferredSize
             Dim host As New ToolStripControlHost(view)
             host.Visible = Visible
+            AddHandler view.SizeChanged, Sub() host.Size = view.Size
             AddHandler Changed, Sub() host.Visible = Visible
             Return host
         End Function
@@ -163,18 +164,9 @@ Namespace DevComponents.DotNetBar
                 AddHandler b.Click, Sub() OnClick()
             End If
             If ImagePosition = eImagePosition.Top Then b.TextImageRelation = TextImageRelation.ImageAboveText
+            b.AutoToolTip = False
             b.ToolTipText = Tooltip
             b.Visible = Visible
-            AddHandler Changed, Sub()
-                                    b.Text = Text
-                                    b.Visible = Visible
-                                End Sub
-            Return b
-        End Function
-
-        Friend Overrides Function CreateView() As Control
-            Dim b As New Button With {.AutoSize = True, .Text = Text, .Image = Image, .Visible = Visible}
-            AddHandler b.Click, Sub() OnClick()
             AddHandler Changed, Sub()
                                     b.Text = Text
                                     b.Visible = Visible
@@ -286,8 +278,10 @@ Namespace DevComponents.DotNetBar
         End Property
 
         Friend Overrides Function CreateView() As Control
-            Dim pnl As New Panel With {.Size = New Size(150, pCombo.PreferredHeight)}
+            Dim pnl As New Panel With {.Size = New Size(150, Math.Max(pCombo.Height, pCombo.PreferredHeight))}
             pnl.Controls.Add(pCombo)
+            ' The combo keeps the height of its font; the panel follows it.
+            AddHandler pCombo.SizeChanged, Sub() pnl.Height = pCombo.Height
             If Caption <> "" Then
                 pnl.Controls.Add(New Label With {.Text = Caption, .AutoSize = True, .Dock = DockStyle.Left,
                                                  .TextAlign = ContentAlignment.MiddleLeft})
@@ -327,6 +321,7 @@ Namespace DevComponents.DotNetBar
                 Dim view As Control = it.CreateView()
                 If LayoutOrientation = eOrientation.Vertical Then view.Width = width
                 view.Visible = it.Visible
+                view.Margin = New Padding(1)
                 flow.Controls.Add(view)
             Next
             Return flow

@@ -219,6 +219,7 @@ Namespace DevComponents.DotNetBar
         Public Property Style As eDotNetBarStyle
 
         Public Sub New()
+            pStrip.Font = Font
             Controls.Add(pStrip)
             Controls.Add(pTitle)
         End Sub
@@ -270,6 +271,11 @@ Namespace DevComponents.DotNetBar
         Protected Overrides Sub OnCreateControl()
             BuildItems()
             MyBase.OnCreateControl()
+        End Sub
+
+        Protected Overrides Sub OnFontChanged(e As EventArgs)
+            pStrip.Font = Font
+            MyBase.OnFontChanged(e)
         End Sub
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)

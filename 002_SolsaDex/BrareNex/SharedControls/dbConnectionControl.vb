@@ -29,6 +29,9 @@ Namespace BrareNex.SharedControls
             cboType.Items.AddRange(New Object() {"Database (SQL through ODBC)", "Excel Workbook", "XML DataSet File"})
             cboType.SelectedIndex = 0
             Controls.AddRange(New Control() {lblType, cboType, lblConnection, txtConnection, btnBuild, lblSelect, txtSelect})
+            txtConnection.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
+            btnBuild.Anchor = AnchorStyles.Top Or AnchorStyles.Right
+            txtSelect.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
             AddHandler cboType.SelectedIndexChanged, AddressOf cboType_SelectedIndexChanged
             Size = New Size(440, 78)
             ShowCaptions()
@@ -47,6 +50,7 @@ Namespace BrareNex.SharedControls
             End Set
         End Property
 
+        ''' <summary>Places the fields for the current size; anchors keep them placed on resizing.</summary>
         Private Sub LayoutFields()
             Dim w As Integer = Math.Max(ClientSize.Width - mControlLeft, 60)
             lblType.SetBounds(0, 3, mControlLeft - 4, 20)
@@ -56,11 +60,6 @@ Namespace BrareNex.SharedControls
             btnBuild.SetBounds(ClientSize.Width - 24, RowHeight - 1, 24, 22)
             lblSelect.SetBounds(0, 2 * RowHeight + 3, mControlLeft - 4, 20)
             txtSelect.SetBounds(mControlLeft, 2 * RowHeight, w, Math.Max(ClientSize.Height - 2 * RowHeight, 20))
-        End Sub
-
-        Protected Overrides Sub OnResize(ByVal e As EventArgs)
-            MyBase.OnResize(e)
-            LayoutFields()
         End Sub
 
         Private Sub ShowCaptions()
