@@ -13,7 +13,7 @@ Namespace C1.Win.C1FlexGrid
         Inherits Control
         Implements ISupportInitialize
 
-        Private WithEvents pView As New DataGridView
+        Private WithEvents pView As DataGridView = New GridView
         Private pRows As RowCollection
         Private pCols As ColumnCollection
         Private pStyles As CellStyleCollection
@@ -438,14 +438,27 @@ Namespace C1.Win.C1FlexGrid
             pCols(e.Column.Index + pCols.Fixed).pWidth = e.Column.Width
         End Sub
 
-        ''' <summary>
-        ''' Keys pressed in the view are the grid's own KeyDown. Ctrl+0 is kept from the view, which
-        ''' would otherwise blank the cell after a KeyDown handler has set it.
-        ''' </summary>
+        ''' <summary>Keys pressed in the view are the grid's own KeyDown.</summary>
         Private Sub pView_KeyDown(sender As Object, e As KeyEventArgs) Handles pView.KeyDown
             OnKeyDown(e)
-            If e.Control AndAlso (e.KeyCode = Keys.D0 OrElse e.KeyCode = Keys.NumPad0) Then e.Handled = True
         End Sub
+
+        ''' <summary>
+        ''' The view. Ctrl+0 outside an edit goes to the grid's KeyDown alone, before the view sees it:
+        ''' the view would take it as typing (start an edit) and blank the cell after a KeyDown handler
+        ''' has set it.
+        ''' </summary>
+        Private Class GridView
+            Inherits DataGridView
+
+            Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+                If IsCurrentCellInEditMode OrElse (keyData <> (Keys.Control Or Keys.D0) AndAlso keyData <> (Keys.Control Or Keys.NumPad0)) Then
+                    Return MyBase.ProcessCmdKey(msg, keyData)
+                End If
+                CType(Parent, C1FlexGrid).OnKeyDown(New KeyEventArgs(keyData))
+                Return True
+            End Function
+        End Class
 
         Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
             MyBase.OnKeyDown(e)

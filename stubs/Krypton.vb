@@ -80,6 +80,15 @@ Namespace ComponentFactory.Krypton.Toolkit
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
+        ''' <summary>
+        ''' The panel takes the new size at once, even while layout is suspended, so the controls a
+        ''' designer anchors to its right or bottom keep their distance to that edge.
+        ''' </summary>
+        Protected Overrides Sub OnSizeChanged(e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            pPanel.SetBounds(0, pHeader.Height, ClientSize.Width, Math.Max(ClientSize.Height - pHeader.Height, 0))
+        End Sub
+
         Private Sub pValuesPrimary_Changed(sender As Object, e As EventArgs) Handles pValuesPrimary.Changed
             pHeader.Text = pValuesPrimary.Heading
         End Sub

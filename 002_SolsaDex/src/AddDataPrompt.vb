@@ -17,7 +17,7 @@ Friend Class AddDataPrompt
         For intX As Integer = 1 To (Grd.grdData.Cols.Count - 1)
             Me.cboGridPK.Items.Add(Grd.grdData.Cols(intX).Caption, Grd.grdData.Cols(intX).Caption, -1)
         Next
-        ' With no key columns to pick, updating existing rows cannot be chosen.
+        ' With no key columns to pick, updating existing rows cannot be chosen, and no key is read.
         If Me.cboGridPK.Items.Count = 0 Then
             Me.chkCheckForDuplicates.Enabled = False
         Else
@@ -104,7 +104,7 @@ Friend Class AddDataPrompt
             Me.Cursor = Cursors.WaitCursor
             Application.DoEvents()
 
-            Me.Sheet.AddData(Me.cnSource, CType(CType(Me.cboMergeOption.SelectedItem, ComboItem).ID, MissingSchemaAction), Me.chkCheckForDuplicates.Checked, Me.chkCheckForDuplicatesNew.Checked, Me.cboGridPK.SelectedItem.Text, Me.cboSourcePK.Text)
+            Me.Sheet.AddData(Me.cnSource, CType(CType(Me.cboMergeOption.SelectedItem, ComboItem).ID, MissingSchemaAction), Me.chkCheckForDuplicates.Checked, Me.chkCheckForDuplicatesNew.Checked, If(Me.chkCheckForDuplicates.Checked, Me.cboGridPK.SelectedItem.Text, ""), Me.cboSourcePK.Text)
             Return True
         Catch ex As Exception
             Return False

@@ -578,7 +578,7 @@ Public Class DataGrid
                 val = grdData.GetData(Row, ColIndx).ToString.Trim
             End If
 
-            If line <> "" Then line &= ColumnSep
+            If ColIndx > 1 Then line &= ColumnSep
             line &= val.Replace(ColumnSep, "")
         Next
 
@@ -849,6 +849,7 @@ Public Class DataGrid
                     frc = New C1.Win.C1FlexGrid.RowColEventArgs(rw, grdData.Cols.IndexOf(ColumnName))
                     If DoReplace > 0 Then
                         grdData.SetData(frc.Row, frc.Col, grdData.GetDataDisplay(frc.Row, frc.Col).Replace(SearchText, ReplaceText))
+                        grdData.SetUserData(frc.Row, frc.Col, grdData.GetData(frc.Row, frc.Col))
                     End If
                 End If
             Else
@@ -857,6 +858,7 @@ Public Class DataGrid
                         frc = New C1.Win.C1FlexGrid.RowColEventArgs(rw, col)
                         If DoReplace > 0 Then
                             grdData.SetData(frc.Row, frc.Col, grdData.GetDataDisplay(frc.Row, frc.Col).Replace(SearchText, ReplaceText))
+                            grdData.SetUserData(frc.Row, frc.Col, grdData.GetData(frc.Row, frc.Col))
                         End If
                         ' No and Replace_One stop at the first hit. Replace_All runs through every
                         ' row from the top.

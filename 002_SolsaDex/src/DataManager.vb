@@ -243,7 +243,7 @@ Public Class DataManager
             If IsOK = MsgBoxResult.Cancel Then Exit Sub
 
             Dim pfRead As New ProjectFile(Filename)
-            tabMain.Tabs.Clear()
+            NewProject(False)
             Dim arSources As List(Of DataSheet) = pfRead.GetDataSheets()
             For Ix As Integer = 0 To arSources.Count - 1
                 ' Only the first sheet (Ix = 0) is selected, so the project opens on its first

@@ -45,7 +45,7 @@ Friend Class ExportData
             ' Tabs are told apart by name, and any tab other than Excel or XML exports as text.
             If tabMain.SelectedTab.Name = tbiExcel.Name Then
                 If txtFilenameXls.Text.Trim = "" Then Return False
-                ParentCtl.SaveToExcel(txtFilenameXls.Text, PromptToOpen)
+                If Not ParentCtl.SaveToExcel(txtFilenameXls.Text, PromptToOpen) Then Return False
             ElseIf tabMain.SelectedTab.Name = tbiXML.Name Then
                 If txtFilenameXML.Text.Trim = "" Then Return False
                 ParentCtl.SaveXML(txtFilenameXML.Text)

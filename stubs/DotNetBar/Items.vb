@@ -39,12 +39,15 @@ Namespace DevComponents.DotNetBar
             RaiseEvent ItemRemoved(item, index)
         End Sub
 
-        ''' <summary>Removes the items one at a time, so the owner hears of each removal.</summary>
+        ''' <summary>
+        ''' Removes the items held when it starts, one at a time, so the owner hears of each removal.
+        ''' An item the owner adds meanwhile stays.
+        ''' </summary>
         Protected Overrides Sub ClearItems()
             RaiseEvent Clearing()
-            While Count > 0
-                RemoveAt(0)
-            End While
+            For Each it As BaseItem In Items.ToList
+                Remove(it)
+            Next
         End Sub
     End Class
 

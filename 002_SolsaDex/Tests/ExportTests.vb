@@ -1,0 +1,159 @@
+Imports System.IO
+Imports System.Linq
+Imports DevComponents.DotNetBar
+Imports SolsaDex
+Imports Xunit
+
+''' <summary>
+''' Export a sheet: the ribbon's Export opens the "Export Worksheet To" dialog of the selected
+''' sheet; its name boxes are filled as the browse buttons' OK fills them, then Save (OK) or Apply.
+''' </summary>
+Public Class ExportTests
+
+    ''' <summary>Sheet1 of a new project holding Name/Age for Ann and Bob, as an import leaves it.</summary>
+    Private Shared Function LoadedGrid(ByVal frm As DataManager) As DataGrid
+        Dim tbl As New DataTable("People")
+        tbl.Columns.Add("Name", GetType(String))
+        tbl.Columns.Add("Age", GetType(Integer))
+        tbl.Rows.Add("Ann", 31)
+        tbl.Rows.Add("Bob", 42)
+        Dim grd As DataGrid = CType(CType(frm.tabMain.SelectedTab, SuperTabItem).AttachedControl.Controls(0), DataGrid)
+        grd.ReloadFromSource(tbl)
+        Return grd
+    End Function
+
+    ''' <summary>The ribbon's Export, as the user clicks it; returns the dialog it shows.</summary>
+    Private Shared Function OpenExport(ByVal frm As DataManager) As ExportData
+        ClickItem(frm.biExportSheet)
+        Return Application.OpenForms.OfType(Of ExportData).Single
+    End Function
+
+    Private Shared Function TempName(ByVal Extension As String) As String
+        Return Path.Combine(Path.GetTempPath(), "SolsaDexExport_" & Guid.NewGuid().ToString("N") & Extension)
+    End Function
+
+    Private Shared Function ReadCells(ByVal Filename As String) As String(,)
+        Using eng As New Syncfusion.XlsIO.ExcelEngine
+            Dim wb As Syncfusion.XlsIO.IWorkbook = eng.Excel.Workbooks.Open(Filename, Syncfusion.XlsIO.ExcelVersion.Excel2010)
+            Dim sht As Syncfusion.XlsIO.IWorksheet = wb.Worksheets(0)
+            Assert.Equal("Sheet1", sht.Name)
+            Dim Cells(2, 1) As String
+            For r As Integer = 0 To 2
+                For c As Integer = 0 To 1
+                    Cells(r, c) = sht.Range(r + 1, c + 1).Text
+                Next
+            Next
+            wb.Close()
+            Return Cells
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Excel_SaveWritesXlsxAndCloses_ApplyWritesOldXlsAndOffersToOpenIt()
+        Dim Xlsx As String = TempName(".xlsx")
+        Dim Xls As String = Path.ChangeExtension(Xlsx, ".xls")
+        Try
+            Using frm As New DataManager
+                LoadedGrid(frm)
+
+                Dim dlg As ExportData = OpenExport(frm)
+                Assert.Same(dlg.tbiExcel, dlg.tabMain.SelectedTab)
+                dlg.txtFilenameXls.Text = Xlsx
+                dlg.btnOk.PerformClick()
+                Assert.True(dlg.IsDisposed)
+                ' .xlsx is a zip package.
+                Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(Xlsx).Take(2).ToArray)
+                Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}}, ReadCells(Xlsx))
+
+                dlg = OpenExport(frm)
+                dlg.txtFilenameXls.Text = Xlsx
+                dlg.radXlVersionOld.Checked = True
+                Assert.Equal(Xls, dlg.txtFilenameXls.Text)
+                Assert.Equal({"Grid Exported"}, Answering(Sub() dlg.btnSave.PerformClick(), "No"))
+                Assert.False(dlg.IsDisposed)
+                ' .xls is an OLE2 compound file.
+                Assert.Equal(New Byte() {&HD0, &HCF, &H11, &HE0}, File.ReadAllBytes(Xls).Take(4).ToArray)
+                Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}}, ReadCells(Xls))
+                dlg.Close()
+            End Using
+        Finally
+            File.Delete(Xlsx)
+            File.Delete(Xls)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub XML_SaveWritesTheSheetAsATable()
+        Dim Filename As String = TempName(".xml")
+        Try
+            Using frm As New DataManager
+                LoadedGrid(frm)
+                Dim dlg As ExportData = OpenExport(frm)
+                dlg.tabMain.SelectedTab = dlg.tbiXML
+                dlg.txtFilenameXML.Text = Filename
+                dlg.btnOk.PerformClick()
+                Assert.True(dlg.IsDisposed)
+            End Using
+
+            Dim ds As New DataSet
+            ds.ReadXml(Filename)
+            Dim tbl As DataTable = ds.Tables("Sheet1")
+            Assert.Equal({"Name", "Age"}, tbl.Columns.Cast(Of DataColumn).Select(Function(dc) dc.ColumnName))
+            Assert.Equal({"Ann", "31", "Bob", "42"}, tbl.Rows.Cast(Of DataRow).SelectMany(Function(dr) dr.ItemArray.Select(Function(v) v.ToString)))
+        Finally
+            File.Delete(Filename)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Text_EachColumnDividerPresetWritesItsLines()
+        Dim Filename As String = TempName(".csv")
+        Dim Expected As String()() = {
+            New String() {"Name,Age", "Ann,31", ",42"},
+            New String() {"""Name"",""Age""", """Ann"",""31""", """"",""42"""},
+            New String() {"Name" & vbTab & "Age", "Ann" & vbTab & "31", vbTab & "42"},
+            New String() {"Name;Age", "Ann;31", ";42"},
+            New String() {"Name|Age", "Ann|31", "|42"}}
+        Try
+            Using frm As New DataManager
+                ' Bob's name is null: his line still starts with the divider.
+                LoadedGrid(frm).grdData.SetUserData(2, 1, DBNull.Value)
+                Dim dlg As ExportData = OpenExport(frm)
+                dlg.tabMain.SelectedTab = dlg.tbiText
+                dlg.txtFilenameTxt.Text = Filename
+                Assert.Equal(Expected.Length, dlg.cboTextColumns.Items.Count)
+                For Ix As Integer = 0 To Expected.Length - 1
+                    dlg.cboTextColumns.SelectedIndex = Ix
+                    dlg.btnSave.PerformClick()
+                    ' The file ends with a blank line.
+                    Assert.Equal(Expected(Ix).Concat({""}), File.ReadAllLines(Filename))
+                Next
+                Assert.False(dlg.IsDisposed)
+                dlg.Close()
+            End Using
+        Finally
+            File.Delete(Filename)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Save_KeepsTheDialogOpenWhenNothingWasWritten()
+        Dim Missing As String = Path.Combine(Path.GetTempPath(), "SolsaDexNoSuchDir_" & Guid.NewGuid().ToString("N"), "out.xlsx")
+        Using frm As New DataManager
+            LoadedGrid(frm)
+            Dim dlg As ExportData = OpenExport(frm)
+
+            ' A blank name: no message, no file.
+            dlg.btnOk.PerformClick()
+            Assert.False(dlg.IsDisposed)
+
+            ' A failed Excel export shows its error and leaves the dialog for a correction.
+            dlg.txtFilenameXls.Text = Missing
+            Assert.Equal({"Error Exporting Workbook"}, Answering(Sub() dlg.btnOk.PerformClick(), "OK"))
+            Assert.False(dlg.IsDisposed)
+            Assert.False(File.Exists(Missing))
+            dlg.Close()
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,153 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports BrareNex.Libraries
+Imports DevComponents.DotNetBar
+Imports SolsaDex
+Imports Xunit
+
+''' <summary>
+''' "SQL" (ribbon Data Sheets group): the GenerateSQL form builds INSERT or UPDATE statements from
+''' the sheet's mapped columns, shows them below or saves them to a file.
+''' </summary>
+Public Class GenerateSqlTests
+
+    Private Const PgConnection As String = "Driver={PostgreSQL Unicode};Server=localhost;Port=5432;Database=solsadex;Uid=solsadex;Pwd=solsadex;"
+
+    ''' <summary>
+    ''' Runs Test on a project read from an XML DataSet file whose sheet People holds (1 Ann 31),
+    ''' (2 O'Brien null), (null Cy 25), (4 Dee 50), mapped to the columns id, [full name] and age,
+    ''' with the GenerateSQL form opened by the ribbon button.
+    ''' </summary>
+    Private Shared Sub WithPeopleSql(ByVal Test As Action(Of DataGrid, GenerateSQL))
+        Dim ds As New DataSet("Data")
+        Dim Tbl As DataTable = ds.Tables.Add("People")
+        Tbl.Columns.Add("Id", GetType(Integer))
+        Tbl.Columns.Add("Name", GetType(String))
+        Tbl.Columns.Add("Age", GetType(Integer))
+        Tbl.Rows.Add(1, "Ann", 31)
+        Tbl.Rows.Add(2, "O'Brien", DBNull.Value)
+        Tbl.Rows.Add(DBNull.Value, "Cy", 25)
+        Tbl.Rows.Add(4, "Dee", 50)
+        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexSql_" & Guid.NewGuid().ToString("N") & ".xml")
+        ds.WriteXml(Filename, XmlWriteMode.WriteSchema)
+        Try
+            Using frm As New DataManager
+                GetType(DataManager).GetMethod("NewProject_FromXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Filename})
+                Dim grd As DataGrid = CType(CType(frm.tabMain.Tabs(0), SuperTabItem).AttachedControl.Controls(0), DataGrid)
+                grd.DataSheet.Mappings(0).TargetName = "id"
+                grd.DataSheet.Mappings(1).TargetName = "full name"
+                grd.DataSheet.Mappings(2).TargetName = "age"
+                Test(grd, OpenGenerateSql(frm))
+            End Using
+        Finally
+            File.Delete(Filename)
+        End Try
+    End Sub
+
+    ''' <summary>Clicks "SQL" and returns the form it shows.</summary>
+    Private Shared Function OpenGenerateSql(ByVal frm As DataManager) As GenerateSQL
+        ClickItem(frm.biGenerateSQL)
+        Return Application.OpenForms.OfType(Of GenerateSQL)().Single()
+    End Function
+
+    <Fact>
+    Public Sub DisplayBelow_ShowsInsertStatementsForEveryRow()
+        WithPeopleSql(
+            Sub(grd, gs)
+                Try
+                    gs.txtTablename.Text = "people"
+                    gs.txtPrimaryColumn.Text = "id"
+                    Assert.True(gs.radInsert.Checked)
+                    Assert.Empty(Answering(Sub() gs.btnDisplaySQL.PerformClick(), "OK"))
+
+                    ' The key is left out without "Insert PK"; text is quoted, names with spaces bracketed.
+                    Assert.Equal(String.Join(vbCrLf, {
+                        "INSERT INTO people ([full name], age) VALUES ('Ann', 31)",
+                        "INSERT INTO people ([full name], age) VALUES ('O''Brien', NULL)",
+                        "INSERT INTO people ([full name], age) VALUES ('Cy', 25)",
+                        "INSERT INTO people ([full name], age) VALUES ('Dee', 50)",
+                        ""}), gs.txtSQL.Text)
+
+                    ' Close lies inside the settings panel, and closes the form.
+                    Assert.True(gs.btnClose.Parent.ClientRectangle.Contains(gs.btnClose.Bounds))
+                    gs.btnClose.PerformClick()
+                    Assert.True(gs.IsDisposed)
+                Finally
+                    If Not gs.IsDisposed Then gs.Close()
+                End Try
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' With rows 2 to 4 selected, Save to File (after the file dialog's OK) writes the UPDATEs of
+    ''' rows 2 and 4: row 3 has no key value.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveToFile_WritesUpdateStatementsOfTheSelection()
+        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexSql_" & Guid.NewGuid().ToString("N") & ".sql")
+        Try
+            WithPeopleSql(
+                Sub(grd, gs)
+                    Try
+                        Dim View As DataGridView = grd.grdData.Controls.OfType(Of DataGridView)().Single()
+                        grd.grdData.Row = 2
+                        View.ClearSelection()
+                        View.Rows(1).Cells(0).Selected = True
+                        View.Rows(2).Cells(0).Selected = True
+                        View.Rows(3).Cells(0).Selected = True
+
+                        gs.txtTablename.Text = "people"
+                        gs.txtPrimaryColumn.Text = "id"
+                        gs.radUpdate.Checked = True
+                        gs.chkSelectionOnly.Checked = True
+                        Assert.False(gs.radInsert.Checked)
+
+                        ' What btnSaveSQL_Click does once the SaveFileDialog returns OK.
+                        Dim action As SqlGenerateActionEnum = SqlGenerateActionEnum.Insert
+                        If gs.radUpdate.Checked Then action = SqlGenerateActionEnum.Update
+                        grd.GenerateSQL(Filename, gs.txtTablename.Text.Trim, gs.txtPrimaryColumn.Text.Trim, gs.chkInsertPK.Checked, action, gs.chkSelectionOnly.Checked)
+                    Finally
+                        gs.Close()
+                    End Try
+                End Sub)
+
+            Assert.Equal({
+                "UPDATE people SET [full name] = 'O''Brien', age = NULL WHERE id = 2",
+                "UPDATE people SET [full name] = 'Dee', age = 50 WHERE id = 4",
+                ""}, File.ReadAllLines(Filename))
+        Finally
+            File.Delete(Filename)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Over 500 rows (here 501, read from PostgreSQL by Refresh), Display Below first asks:
+    ''' Cancel shows nothing, No shows every statement.
+    ''' </summary>
+    <Fact>
+    Public Sub DisplayBelow_OverFiveHundredRows_AsksFirst()
+        Using frm As New DataManager
+            Dim grd As DataGrid = CType(CType(frm.tabMain.Tabs(0), SuperTabItem).AttachedControl.Controls(0), DataGrid)
+            grd.DataSheet.DataSource = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT g AS n FROM generate_series(1, 501) AS g"}
+            Assert.Empty(Answering(Sub() ClickItem(frm.biRefreshData), "OK"))
+            Assert.Equal(502, grd.grdData.Rows.Count)
+            grd.DataSheet.Mappings(0).TargetName = "n"
+
+            Dim gs As GenerateSQL = OpenGenerateSql(frm)
+            Try
+                gs.txtTablename.Text = "numbers"
+                Assert.Equal({"Large Batch Request"}, Answering(Sub() gs.btnDisplaySQL.PerformClick(), "Cancel"))
+                Assert.Equal("", gs.txtSQL.Text)
+
+                Assert.Equal({"Large Batch Request"}, Answering(Sub() gs.btnDisplaySQL.PerformClick(), "No"))
+                Dim Lines As String() = gs.txtSQL.Text.Split({vbCrLf}, StringSplitOptions.None)
+                Assert.Equal(502, Lines.Length)
+                Assert.Equal("INSERT INTO numbers (n) VALUES (501)", Lines(500))
+            Finally
+                gs.Close()
+            End Try
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,98 @@
+Imports System.Linq
+Imports System.Reflection
+Imports DevComponents.DotNetBar
+Imports SolsaDex
+Imports Xunit
+
+''' <summary>
+''' The sheet's grid as the user works in it: edits, Ctrl+0, the Del key and the "Grid Actions"
+''' context menu, with the status bar's cell and count labels following.
+''' </summary>
+Public Class GridTests
+
+    ''' <summary>The shown window's Sheet1, filled with Name/Age for Ann, Bob and Cleo as an import leaves it.</summary>
+    Private Shared Function LoadedGrid(ByVal frm As DataManager) As DataGrid
+        Dim tbl As New DataTable("People")
+        tbl.Columns.Add("Name", GetType(String))
+        tbl.Columns.Add("Age", GetType(Integer))
+        tbl.Rows.Add("Ann", 31)
+        tbl.Rows.Add("Bob", 42)
+        tbl.Rows.Add("Cleo", 27)
+        frm.Show()
+        Dim grd As DataGrid = CType(CType(frm.tabMain.SelectedTab, SuperTabItem).AttachedControl.Controls(0), DataGrid)
+        grd.ReloadFromSource(tbl)
+        Return grd
+    End Function
+
+    ''' <summary>The cells the user sees and types in: view cell (c, r) is grid cell (r + 1, c + 1).</summary>
+    Private Shared Function View(ByVal grd As DataGrid) As DataGridView
+        Return grd.grdData.Controls.OfType(Of DataGridView).Single
+    End Function
+
+    ''' <summary>
+    ''' A key pressed in the grid, the way the message loop passes it: first as a command key,
+    ''' then, if no command took it, as the view's KeyDown.
+    ''' </summary>
+    Private Shared Sub Press(ByVal grd As DataGrid, ByVal Key As Keys)
+        Dim vw As DataGridView = View(grd)
+        Dim Args As Object() = {Message.Create(vw.Handle, &H100, New IntPtr(Key And Keys.KeyCode), IntPtr.Zero), Key}
+        If Not CBool(vw.GetType.GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vw, Args)) Then
+            GetType(DataGridView).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vw, New Object() {New KeyEventArgs(Key)})
+        End If
+    End Sub
+
+    ''' <summary>What the status bar shows: row, column and counts.</summary>
+    Private Shared Function Status(ByVal grd As DataGrid) As String()
+        Return {grd.lblRow.Text, grd.lblColumn.Text, grd.lblCounts.Text}
+    End Function
+
+    <Fact>
+    Public Sub EditAndCtrl0_SetTheCellAndTheValueTheExportsWrite()
+        Using frm As New DataManager
+            Dim grd As DataGrid = LoadedGrid(frm)
+            Dim vw As DataGridView = View(grd)
+
+            vw.CurrentCell = vw(1, 1)
+            vw.BeginEdit(True)
+            vw.EditingControl.Text = "43"
+            vw.EndEdit()
+            Assert.Equal("43", grd.grdData.GetDataDisplay(2, 2))
+            Assert.Equal("43", grd.grdData.GetUserData(2, 2))
+
+            vw.CurrentCell = vw(1, 2)
+            Press(grd, Keys.Control Or Keys.D0)
+            Assert.False(vw.IsCurrentCellInEditMode)
+            Assert.Equal(grd.DataSheet.NullDisplayText, grd.grdData.GetDataDisplay(3, 2))
+            Assert.True(IsDBNull(grd.grdData.GetUserData(3, 2)))
+
+            Assert.Equal({"Name,Age", "Ann,31", "Bob,43", "Cleo,", ""}, grd.GenerateCsv(","))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRowColumnAndDelKey_RemoveThemAndTheLabelsFollow()
+        Using frm As New DataManager
+            Dim grd As DataGrid = LoadedGrid(frm)
+            Dim vw As DataGridView = View(grd)
+            Assert.Equal({"1", "[Name]", "3 Rows, 2 Columns"}, Status(grd))
+
+            vw.CurrentCell = vw(1, 1)
+            Assert.Equal({"2", "[Age]", "3 Rows, 2 Columns"}, Status(grd))
+
+            ClickItem(grd.biRowDelete)
+            Assert.Equal({"Ann", "Cleo"}, {1, 2}.Select(Function(r) grd.grdData.GetDataDisplay(r, 1)))
+            Assert.Equal("2 Rows, 2 Columns", grd.lblCounts.Text)
+
+            ClickItem(grd.biColDelete)
+            Assert.Equal(2, grd.grdData.Cols.Count)
+            Assert.Equal("Name", grd.grdData.Cols(1).Name)
+            Assert.Equal({"2", "[Name]", "2 Rows, 1 Columns"}, Status(grd))
+
+            vw.CurrentCell = vw(0, 0)
+            Press(grd, Keys.Delete)
+            Assert.Equal("Cleo", grd.grdData.GetDataDisplay(1, 1))
+            Assert.Equal("1 Rows, 1 Columns", grd.lblCounts.Text)
+        End Using
+    End Sub
+
+End Class
