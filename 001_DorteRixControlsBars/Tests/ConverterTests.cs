@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using System.Collections.Generic;
 using System.ComponentModel;
 using System.ComponentModel.Design.Serialization;
 using System.Drawing;
@@ -38,37 +37,6 @@ namespace DorteRix.Controls.Bars.Tests
          public bool OnComponentChanging() { return true; }
          public void OnComponentChanged() { }
          public object GetService(Type serviceType) { return null; }
-      }
-
-      /// <summary>
-      /// Runs an action while a timer closes every exception report that opens, and returns how
-      /// many were closed.
-      /// </summary>
-      private static int CloseReportsDuring(Action action)
-      {
-         int reports = 0;
-         using (Timer timer = new Timer())
-         {
-            timer.Interval = 50;
-            timer.Tick += delegate
-            {
-               List<Form> open = new List<Form>();
-               foreach (Form form in Application.OpenForms)
-                  open.Add(form);
-               foreach (Form form in open)
-               {
-                  if (form is ExceptionReportingDialog)
-                  {
-                     reports++;
-                     form.Close();
-                  }
-               }
-            };
-            timer.Start();
-            action();
-            timer.Stop();
-         }
-         return reports;
       }
 
       private static object[] Values(BrushDefinition b)
@@ -124,7 +92,7 @@ namespace DorteRix.Controls.Bars.Tests
          // A missing value is reported and a default brush comes back instead.
          values.Remove("HotFadeColorOpacity");
          BrushDefinition fallback = null;
-         Assert.Equal(1, CloseReportsDuring(() => fallback = (BrushDefinition)converter.CreateInstance(null, values)));
+         Assert.Single(ExceptionReports.CloseDuring(() => fallback = (BrushDefinition)converter.CreateInstance(null, values)));
          Assert.Equal(new object[] { BrushStyle.Solid, Color.Empty, 255, Color.Empty, 255, FadeDirection.N, Color.Empty, 255, Color.Empty, 255 },
                       Values(fallback));
       }
@@ -157,7 +125,7 @@ namespace DorteRix.Controls.Bars.Tests
          values["Color"] = Color.Green;
          values["Opacity"] = "half";
          PenDefinition partial = null;
-         Assert.Equal(1, CloseReportsDuring(() => partial = (PenDefinition)converter.CreateInstance(null, values)));
+         Assert.Single(ExceptionReports.CloseDuring(() => partial = (PenDefinition)converter.CreateInstance(null, values)));
          Assert.Equal(Color.Green, partial.Color);
          Assert.Equal(255, partial.Opacity);
       }
@@ -217,7 +185,7 @@ namespace DorteRix.Controls.Bars.Tests
                ArrayList indices = null;
                ArrayList keys = null;
                // No error may be reported on the way, as one would be if the parent were read.
-               Assert.Equal(0, CloseReportsDuring(() =>
+               Assert.Empty(ExceptionReports.CloseDuring(() =>
                {
                   indices = new ArrayList(indexConverter.GetStandardValues(new Context(item, "ImageIndex")));
                   keys = new ArrayList(keyConverter.GetStandardValues(new Context(item, "ImageKey")));

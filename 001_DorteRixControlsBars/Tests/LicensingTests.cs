@@ -4,7 +4,6 @@ using System.ComponentModel;
 using System.Globalization;
 using System.IO;
 using System.Reflection;
-using System.Windows.Forms;
 using DorteRix.Common.Licensing;
 using Xunit;
 
@@ -61,37 +60,6 @@ namespace DorteRix.Controls.Bars.Tests
       private static string Date(int daysFromToday)
       {
          return DateTime.Today.AddDays(daysFromToday).ToString("yyMMdd", CultureInfo.InvariantCulture);
-      }
-
-      /// <summary>
-      /// Runs an action while a timer closes every exception report that opens, and returns the
-      /// details text of each report closed.
-      /// </summary>
-      private static List<string> CloseReportsDuring(Action action)
-      {
-         List<string> reports = new List<string>();
-         using (Timer timer = new Timer())
-         {
-            timer.Interval = 50;
-            timer.Tick += delegate
-            {
-               List<Form> open = new List<Form>();
-               foreach (Form form in Application.OpenForms)
-                  open.Add(form);
-               foreach (Form form in open)
-               {
-                  if (form is ExceptionReportingDialog)
-                  {
-                     reports.Add(form.Controls.Find("textBoxDetails", false)[0].Text);
-                     form.Close();
-                  }
-               }
-            };
-            timer.Start();
-            action();
-            timer.Stop();
-         }
-         return reports;
       }
 
       #endregion
@@ -229,39 +197,39 @@ namespace DorteRix.Controls.Bars.Tests
       public void TaskBarReportsLicenseExceptionAndHasNoLicence()
       {
          TaskBar taskBar = null;
-         List<string> reports = CloseReportsDuring(() => taskBar = new TaskBar());
+         List<string> reports = ExceptionReports.CloseDuring(() => taskBar = new TaskBar());
 
          Assert.NotNull(taskBar);
          Assert.Null(taskBar.License);
          Assert.Single(reports);
          Assert.Contains(typeof(LicenseException).FullName, reports[0]);
-         CloseReportsDuring(() => taskBar.Dispose());
+         ExceptionReports.CloseDuring(() => taskBar.Dispose());
       }
 
       [Fact]
       public void SuperPanelReportsLicenseExceptionAndHasNoLicence()
       {
          SuperPanel superPanel = null;
-         List<string> reports = CloseReportsDuring(() => superPanel = new SuperPanel());
+         List<string> reports = ExceptionReports.CloseDuring(() => superPanel = new SuperPanel());
 
          Assert.NotNull(superPanel);
          Assert.Null(superPanel.License);
          Assert.Single(reports);
          Assert.Contains(typeof(LicenseException).FullName, reports[0]);
-         CloseReportsDuring(() => superPanel.Dispose());
+         ExceptionReports.CloseDuring(() => superPanel.Dispose());
       }
 
       [Fact]
       public void CollapsingGroupPanelReportsLicenseExceptionAndHasNoLicence()
       {
          CollapsingGroupPanel panel = null;
-         List<string> reports = CloseReportsDuring(() => panel = new CollapsingGroupPanel());
+         List<string> reports = ExceptionReports.CloseDuring(() => panel = new CollapsingGroupPanel());
 
          Assert.NotNull(panel);
          Assert.Null(panel.License);
          Assert.Single(reports);
          Assert.Contains(typeof(LicenseException).FullName, reports[0]);
-         CloseReportsDuring(() => panel.Dispose());
+         ExceptionReports.CloseDuring(() => panel.Dispose());
       }
 
       #endregion

@@ -1,7 +1,6 @@
 Imports System.Data.Odbc
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports BrareNex.Libraries
 Imports DevComponents.DotNetBar
 Imports SolsaDex
@@ -12,19 +11,6 @@ Imports Xunit
 ''' adds missing columns, or updates the rows whose key matches.
 ''' </summary>
 Public Class AddDataTests
-
-    Private Const PgConnection As String = "Driver={PostgreSQL Unicode};Server=localhost;Port=5432;Database=solsadex;Uid=solsadex;Pwd=solsadex;"
-
-    ''' <summary>Writes the tables to a temporary XML DataSet file, with their schema.</summary>
-    Private Shared Function WriteXmlFile(ByVal ParamArray Tables() As DataTable) As String
-        Dim ds As New DataSet("Data")
-        For Each Tbl As DataTable In Tables
-            ds.Tables.Add(Tbl)
-        Next
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexAddData_" & Guid.NewGuid().ToString("N") & ".xml")
-        ds.WriteXml(Filename, XmlWriteMode.WriteSchema)
-        Return Filename
-    End Function
 
     Private Shared Function People(ByVal Name As String) As DataTable
         Dim Tbl As New DataTable(Name)
@@ -46,27 +32,9 @@ Public Class AddDataTests
         Return Tbl
     End Function
 
-    Private Shared Sub OpenFromXML(ByVal frm As DataManager, ByVal Filename As String)
-        GetType(DataManager).GetMethod("NewProject_FromXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Filename})
-    End Sub
-
-    Private Shared Function GridOf(ByVal frm As DataManager, ByVal Ix As Integer) As DataGrid
-        Return CType(CType(frm.tabMain.Tabs(Ix), SuperTabItem).AttachedControl.Controls(0), DataGrid)
-    End Function
-
-    ''' <summary>Clicks "Add Data" and returns the prompt it shows.</summary>
-    Private Shared Function OpenAddData(ByVal frm As DataManager) As AddDataPrompt
-        ClickItem(frm.biAddData_Common)
-        Return Application.OpenForms.OfType(Of AddDataPrompt)().Single()
-    End Function
-
     ''' <summary>Clicks the button; a message box it opens (an error, say) is answered and fails the test.</summary>
     Private Shared Sub Click(ByVal Btn As Button)
         Assert.Empty(Answering(Sub() Btn.PerformClick(), "OK"))
-    End Sub
-
-    Private Shared Sub CloseForm(ByVal Prompt As Form)
-        If Not Prompt.IsDisposed Then Prompt.Close()
     End Sub
 
     Private Shared Function Column(ByVal grd As DataGrid, ByVal Col As Integer) As String()
@@ -75,12 +43,12 @@ Public Class AddDataTests
 
     <Fact>
     Public Sub ImportNow_AppendsRowsToTheGridsColumns()
-        Dim Filename As String = WriteXmlFile(People("People"), Extra())
+        Dim Filename As String = WriteXmlFile("AddData", People("People"), Extra())
         Try
             Using frm As New DataManager
-                OpenFromXML(frm, Filename)
+                OpenXmlProject(frm, Filename)
                 Dim grd As DataGrid = GridOf(frm, 0)
-                Dim Prompt As AddDataPrompt = OpenAddData(frm)
+                Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                 Try
                     Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "Extra"}
                     ' The default merge option: "Ignore Missing Columns".
@@ -103,12 +71,12 @@ Public Class AddDataTests
 
     <Fact>
     Public Sub ImportAndClose_AddsMissingColumns()
-        Dim Filename As String = WriteXmlFile(People("People"), Extra())
+        Dim Filename As String = WriteXmlFile("AddData", People("People"), Extra())
         Try
             Using frm As New DataManager
-                OpenFromXML(frm, Filename)
+                OpenXmlProject(frm, Filename)
                 Dim grd As DataGrid = GridOf(frm, 0)
-                Dim Prompt As AddDataPrompt = OpenAddData(frm)
+                Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                 Try
                     Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "Extra"}
                     Prompt.cboMergeOption.SelectedIndex = 1
@@ -136,11 +104,11 @@ Public Class AddDataTests
     ''' </summary>
     <Fact>
     Public Sub ImportIntoSheetWithNoColumns_AddsTheData()
-        Dim Filename As String = WriteXmlFile(Extra())
+        Dim Filename As String = WriteXmlFile("AddData", Extra())
         Try
             Using frm As New DataManager
                 Dim grd As DataGrid = GridOf(frm, 0)
-                Dim Prompt As AddDataPrompt = OpenAddData(frm)
+                Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                 Try
                     Assert.False(Prompt.chkCheckForDuplicates.Enabled)
                     Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "Extra"}
@@ -166,26 +134,20 @@ Public Class AddDataTests
     <Fact>
     Public Sub UpdateRowsMatchedByKey_WithAndWithoutCheckForNewDuplicates()
         Dim Tablename As String = "solsadex_adddata_" & Guid.NewGuid().ToString("N")
-        Dim Filename As String = WriteXmlFile(People("People"), People("People2"))
+        Dim Filename As String = WriteXmlFile("AddData", People("People"), People("People2"))
         Using cn As New OdbcConnection(PgConnection)
             cn.Open()
-            Using cmd As New OdbcCommand("CREATE TABLE " & Tablename & " (seq serial, id integer, name text)", cn)
-                cmd.ExecuteNonQuery()
-            End Using
+            Execute(cn, "CREATE TABLE " & Tablename & " (seq serial, id integer, name text)")
             For Each Row In {New Object() {2, "Robert"}, New Object() {3, "Cy"}, New Object() {3, "Cyrus"}}
-                Using cmd As New OdbcCommand("INSERT INTO " & Tablename & " (id, name) VALUES (?, ?)", cn)
-                    cmd.Parameters.AddWithValue("id", Row(0))
-                    cmd.Parameters.AddWithValue("name", Row(1))
-                    cmd.ExecuteNonQuery()
-                End Using
+                Execute(cn, "INSERT INTO " & Tablename & " (id, name) VALUES (?, ?)", Row)
             Next
         End Using
         Try
             Using frm As New DataManager
-                OpenFromXML(frm, Filename)
+                OpenXmlProject(frm, Filename)
                 For Ix As Integer = 0 To 1
                     frm.tabMain.SelectedTab = CType(frm.tabMain.Tabs(Ix), SuperTabItem)
-                    Dim Prompt As AddDataPrompt = OpenAddData(frm)
+                    Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                     Try
                         Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT id, name FROM " & Tablename & " ORDER BY seq"}
                         Prompt.chkCheckForDuplicates.Checked = True
@@ -208,24 +170,19 @@ Public Class AddDataTests
             End Using
         Finally
             File.Delete(Filename)
-            Using cn As New OdbcConnection(PgConnection)
-                cn.Open()
-                Using cmd As New OdbcCommand("DROP TABLE " & Tablename, cn)
-                    cmd.ExecuteNonQuery()
-                End Using
-            End Using
+            DropTable(Tablename)
         End Try
     End Sub
 
     ''' <summary>Without a source, or with the key check on but no source key, Import &amp; Close says so and stays open.</summary>
     <Fact>
     Public Sub ImportAndClose_StaysOpen_WhenSourceOrSourceKeyIsMissing()
-        Dim Filename As String = WriteXmlFile(People("People"), Extra())
+        Dim Filename As String = WriteXmlFile("AddData", People("People"), Extra())
         Try
             Using frm As New DataManager
-                OpenFromXML(frm, Filename)
+                OpenXmlProject(frm, Filename)
                 Dim grd As DataGrid = GridOf(frm, 0)
-                Dim Prompt As AddDataPrompt = OpenAddData(frm)
+                Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                 Try
                     Assert.Equal({"Invalid Option"}, Answering(Sub() Prompt.btnOk.PerformClick(), "OK"))
                     Assert.False(Prompt.IsDisposed)

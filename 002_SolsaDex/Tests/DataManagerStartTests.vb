@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Reflection
-Imports DevComponents.DotNetBar
 Imports SolsaDex
 Imports Xunit
 
@@ -9,11 +7,6 @@ Imports Xunit
 ''' project read from an XML DataSet file.
 ''' </summary>
 Public Class DataManagerStartTests
-
-    Private Shared Function GridOf(ByVal frm As DataManager, ByVal Ix As Integer) As DataGrid
-        Dim tab As SuperTabItem = CType(frm.tabMain.Tabs(Ix), SuperTabItem)
-        Return Assert.IsType(Of DataGrid)(tab.AttachedControl.Controls(0))
-    End Function
 
     <Fact>
     Public Sub Start_ShowsOneEmptySheet1()
@@ -32,21 +25,19 @@ Public Class DataManagerStartTests
 
     <Fact>
     Public Sub NewProjectFromXML_GivesOneTabPerTableWithItsData()
-        Dim ds As New DataSet("Data")
-        Dim tPeople As DataTable = ds.Tables.Add("People")
+        Dim tPeople As New DataTable("People")
         tPeople.Columns.Add("Name", GetType(String))
         tPeople.Columns.Add("Age", GetType(Integer))
         tPeople.Rows.Add("Ann", 31)
         tPeople.Rows.Add("Bob", 42)
-        Dim tPlaces As DataTable = ds.Tables.Add("Places")
+        Dim tPlaces As New DataTable("Places")
         tPlaces.Columns.Add("City", GetType(String))
         tPlaces.Rows.Add("Oslo")
 
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexStart_" & Guid.NewGuid().ToString("N") & ".xml")
-        ds.WriteXml(Filename, XmlWriteMode.WriteSchema)
+        Dim Filename As String = WriteXmlFile("Start", tPeople, tPlaces)
         Try
             Using frm As New DataManager
-                GetType(DataManager).GetMethod("NewProject_FromXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Filename})
+                OpenXmlProject(frm, Filename)
 
                 Assert.Equal(2, frm.tabMain.Tabs.Count)
                 Assert.Equal("People", frm.tabMain.Tabs(0).Text)

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports DevComponents.DotNetBar
 Imports SolsaDex
 Imports Xunit
@@ -23,7 +22,7 @@ Public Class EditingTests
 
     ''' <summary>The selected sheet, filled with People as an import leaves it (cursor on row 1, column 1).</summary>
     Private Shared Function LoadedGrid(ByVal frm As DataManager) As DataGrid
-        Dim grd As DataGrid = CType(CType(frm.tabMain.SelectedTab, SuperTabItem).AttachedControl.Controls(0), DataGrid)
+        Dim grd As DataGrid = SelectedGrid(frm)
         grd.ReloadFromSource(People)
         Return grd
     End Function
@@ -87,16 +86,13 @@ Public Class EditingTests
 
     <Fact>
     Public Sub SelectingATab_ShowsThatSheetsColumnsAndLastSearch()
-        Dim ds As New DataSet("Data")
-        ds.Tables.Add(People)
-        Dim tPlaces As DataTable = ds.Tables.Add("Places")
+        Dim tPlaces As New DataTable("Places")
         tPlaces.Columns.Add("Country", GetType(String))
         tPlaces.Rows.Add("Norway")
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexEditing_" & Guid.NewGuid().ToString("N") & ".xml")
-        ds.WriteXml(Filename, XmlWriteMode.WriteSchema)
+        Dim Filename As String = WriteXmlFile("Editing", People, tPlaces)
         Try
             Using frm As New DataManager
-                GetType(DataManager).GetMethod("NewProject_FromXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Filename})
+                OpenXmlProject(frm, Filename)
                 ' The list offers "" (all columns) and the selected sheet's columns.
                 Assert.Equal({"", "Name", "City"}, frm.cboColumnName.Items.Cast(Of String))
                 Search(frm, frm.biFind, "bergen", "City", "Bergen S")

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports DevComponents.DotNetBar
 Imports SolsaDex
 Imports Xunit
 
@@ -17,19 +16,9 @@ Public Class ExportTests
         tbl.Columns.Add("Age", GetType(Integer))
         tbl.Rows.Add("Ann", 31)
         tbl.Rows.Add("Bob", 42)
-        Dim grd As DataGrid = CType(CType(frm.tabMain.SelectedTab, SuperTabItem).AttachedControl.Controls(0), DataGrid)
+        Dim grd As DataGrid = SelectedGrid(frm)
         grd.ReloadFromSource(tbl)
         Return grd
-    End Function
-
-    ''' <summary>The ribbon's Export, as the user clicks it; returns the dialog it shows.</summary>
-    Private Shared Function OpenExport(ByVal frm As DataManager) As ExportData
-        ClickItem(frm.biExportSheet)
-        Return Application.OpenForms.OfType(Of ExportData).Single
-    End Function
-
-    Private Shared Function TempName(ByVal Extension As String) As String
-        Return Path.Combine(Path.GetTempPath(), "SolsaDexExport_" & Guid.NewGuid().ToString("N") & Extension)
     End Function
 
     Private Shared Function ReadCells(ByVal Filename As String) As String(,)
@@ -50,13 +39,13 @@ Public Class ExportTests
 
     <Fact>
     Public Sub Excel_SaveWritesXlsxAndCloses_ApplyWritesOldXlsAndOffersToOpenIt()
-        Dim Xlsx As String = TempName(".xlsx")
+        Dim Xlsx As String = TempName("Export", ".xlsx")
         Dim Xls As String = Path.ChangeExtension(Xlsx, ".xls")
         Try
             Using frm As New DataManager
                 LoadedGrid(frm)
 
-                Dim dlg As ExportData = OpenExport(frm)
+                Dim dlg As ExportData = ClickOpening(Of ExportData)(frm.biExportSheet)
                 Assert.Same(dlg.tbiExcel, dlg.tabMain.SelectedTab)
                 dlg.txtFilenameXls.Text = Xlsx
                 dlg.btnOk.PerformClick()
@@ -65,7 +54,7 @@ Public Class ExportTests
                 Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(Xlsx).Take(2).ToArray)
                 Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}}, ReadCells(Xlsx))
 
-                dlg = OpenExport(frm)
+                dlg = ClickOpening(Of ExportData)(frm.biExportSheet)
                 dlg.txtFilenameXls.Text = Xlsx
                 dlg.radXlVersionOld.Checked = True
                 Assert.Equal(Xls, dlg.txtFilenameXls.Text)
@@ -84,11 +73,11 @@ Public Class ExportTests
 
     <Fact>
     Public Sub XML_SaveWritesTheSheetAsATable()
-        Dim Filename As String = TempName(".xml")
+        Dim Filename As String = TempName("Export", ".xml")
         Try
             Using frm As New DataManager
                 LoadedGrid(frm)
-                Dim dlg As ExportData = OpenExport(frm)
+                Dim dlg As ExportData = ClickOpening(Of ExportData)(frm.biExportSheet)
                 dlg.tabMain.SelectedTab = dlg.tbiXML
                 dlg.txtFilenameXML.Text = Filename
                 dlg.btnOk.PerformClick()
@@ -107,7 +96,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub Text_EachColumnDividerPresetWritesItsLines()
-        Dim Filename As String = TempName(".csv")
+        Dim Filename As String = TempName("Export", ".csv")
         Dim Expected As String()() = {
             New String() {"Name,Age", "Ann,31", ",42"},
             New String() {"""Name"",""Age""", """Ann"",""31""", """"",""42"""},
@@ -118,7 +107,7 @@ Public Class ExportTests
             Using frm As New DataManager
                 ' Bob's name is null: his line still starts with the divider.
                 LoadedGrid(frm).grdData.SetUserData(2, 1, DBNull.Value)
-                Dim dlg As ExportData = OpenExport(frm)
+                Dim dlg As ExportData = ClickOpening(Of ExportData)(frm.biExportSheet)
                 dlg.tabMain.SelectedTab = dlg.tbiText
                 dlg.txtFilenameTxt.Text = Filename
                 Assert.Equal(Expected.Length, dlg.cboTextColumns.Items.Count)
@@ -138,10 +127,10 @@ Public Class ExportTests
 
     <Fact>
     Public Sub Save_KeepsTheDialogOpenWhenNothingWasWritten()
-        Dim Missing As String = Path.Combine(Path.GetTempPath(), "SolsaDexNoSuchDir_" & Guid.NewGuid().ToString("N"), "out.xlsx")
+        Dim Missing As String = Path.Combine(TempName("NoSuchDir", ""), "out.xlsx")
         Using frm As New DataManager
             LoadedGrid(frm)
-            Dim dlg As ExportData = OpenExport(frm)
+            Dim dlg As ExportData = ClickOpening(Of ExportData)(frm.biExportSheet)
 
             ' A blank name: no message, no file.
             dlg.btnOk.PerformClick()

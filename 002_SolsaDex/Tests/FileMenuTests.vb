@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports BrareNex.Libraries
 Imports DevComponents.DotNetBar
 Imports SolsaDex
@@ -12,19 +11,6 @@ Imports Xunit
 ''' </summary>
 Public Class FileMenuTests
 
-    Private Shared Function GridOf(ByVal frm As DataManager, ByVal Ix As Integer) As DataGrid
-        Dim tab As SuperTabItem = CType(frm.tabMain.Tabs(Ix), SuperTabItem)
-        Return Assert.IsType(Of DataGrid)(tab.AttachedControl.Controls(0))
-    End Function
-
-    Private Shared Sub CallPrivate(ByVal frm As DataManager, ByVal Name As String, ByVal ParamArray Args() As Object)
-        GetType(DataManager).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Args)
-    End Sub
-
-    Private Shared Function TempName(ByVal Extension As String) As String
-        Return Path.Combine(Path.GetTempPath(), "SolsaDexFile_" & Guid.NewGuid().ToString("N") & Extension)
-    End Function
-
     Private Shared Function TabTexts(ByVal frm As DataManager) As String()
         Return frm.tabMain.Tabs.Cast(Of BaseItem).Select(Function(t) t.Text).ToArray
     End Function
@@ -34,21 +20,19 @@ Public Class FileMenuTests
     ''' button, while Answering clicks Answers in the other modal forms.
     ''' </summary>
     Private Shared Function SavingAs(ByVal Filename As String, ByVal Action As Action, ByVal ParamArray Answers() As String) As List(Of String)
-        Using tmr As New Timer With {.Interval = 50}
-            AddHandler tmr.Tick,
-                Sub()
-                    For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
-                        ' The file name box is the one plain, editable combo box of the dialog.
-                        Dim cbo As ComboBox = frm.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                        Dim btn As Button = frm.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
-                        If Not frm.Modal OrElse Not frm.Visible OrElse cbo Is Nothing OrElse btn Is Nothing Then Continue For
-                        cbo.Text = Filename
-                        btn.PerformClick()
-                    Next
-                End Sub
-            tmr.Start()
-            Return Answering(Action, Answers)
-        End Using
+        Dim Seen As List(Of String) = Nothing
+        Ticking(Sub() Seen = Answering(Action, Answers),
+            Sub()
+                For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                    ' The file name box is the one plain, editable combo box of the dialog.
+                    Dim cbo As ComboBox = frm.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                    Dim btn As Button = frm.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
+                    If Not frm.Modal OrElse Not frm.Visible OrElse cbo Is Nothing OrElse btn Is Nothing Then Continue For
+                    cbo.Text = Filename
+                    btn.PerformClick()
+                Next
+            End Sub)
+        Return Seen
     End Function
 
     ''' <summary>A project with the sheets People (Name, Age; Bob's age is null) and Places (City).</summary>
@@ -104,7 +88,7 @@ Public Class FileMenuTests
     <InlineData(".xlsx")>
     <InlineData(".xls")>
     Public Sub NewProjectFromExcel_GivesOneTabPerWorksheet(ByVal Extension As String)
-        Dim Filename As String = TempName(Extension)
+        Dim Filename As String = TempName("File", Extension)
         WriteWorkbook(Filename)
         Try
             Using frm As New DataManager
@@ -135,8 +119,8 @@ Public Class FileMenuTests
 
     <Fact>
     Public Sub SaveThenOpenProject_BringsBackSheetsSettingsMappingsAndData()
-        Dim Workbook As String = TempName(".xlsx")
-        Dim Project As String = TempName(".prdmp")
+        Dim Workbook As String = TempName("File", ".xlsx")
+        Dim Project As String = TempName("File", ".prdmp")
         WriteWorkbook(Workbook)
         Try
             Using frm As New DataManager
@@ -188,7 +172,7 @@ Public Class FileMenuTests
 
     <Fact>
     Public Sub OpenProject_NoOpensSettingsOnly_CancelKeepsTheProject()
-        Dim Project As String = TempName(".prdmp")
+        Dim Project As String = TempName("File", ".prdmp")
         Dim pf As New ProjectFile
         pf.Add(New DataSheet With {.SheetName = "People", .SqlTableName = "tblPeople",
                                    .DataSource = New dbConnection(DataSourceTypeEnum.MSExcel, "missing.xlsx") With {.SqlSelect = "People"}})
@@ -214,7 +198,7 @@ Public Class FileMenuTests
 
     <Fact>
     Public Sub UnreadableFile_ShowsAnErrorAndKeepsTheOpenProject()
-        Dim Files As String() = {TempName(".xlsx"), TempName(".xml"), TempName(".prdmp")}
+        Dim Files As String() = {TempName("File", ".xlsx"), TempName("File", ".xml"), TempName("File", ".prdmp")}
         For Each f As String In Files
             File.WriteAllText(f, "not a workbook, dataset or project")
         Next
@@ -238,7 +222,7 @@ Public Class FileMenuTests
     <InlineData(".xlsx", "50-4B")>
     <InlineData(".xls", "D0-CF")>
     Public Sub ExportAllSheetsToExcel_WritesOneWorksheetPerTab(ByVal Extension As String, ByVal Signature As String)
-        Dim Filename As String = TempName(Extension)
+        Dim Filename As String = TempName("File", Extension)
         Try
             Using frm As DataManager = TwoSheetProject()
                 Assert.Equal({"Save Complete"}, SavingAs(Filename, Sub() ClickItem(frm.biProjectExportExcel), "No"))
@@ -266,7 +250,7 @@ Public Class FileMenuTests
 
     <Fact>
     Public Sub ExportAllSheetsToXML_WritesOneTablePerTab()
-        Dim Filename As String = TempName(".xml")
+        Dim Filename As String = TempName("File", ".xml")
         Try
             Using frm As DataManager = TwoSheetProject()
                 Assert.Equal({"Save Complete"}, SavingAs(Filename, Sub() ClickItem(frm.biProjectExportXML), "No"))

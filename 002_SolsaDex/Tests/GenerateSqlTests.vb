@@ -1,8 +1,6 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports BrareNex.Libraries
-Imports DevComponents.DotNetBar
 Imports SolsaDex
 Imports Xunit
 
@@ -12,16 +10,13 @@ Imports Xunit
 ''' </summary>
 Public Class GenerateSqlTests
 
-    Private Const PgConnection As String = "Driver={PostgreSQL Unicode};Server=localhost;Port=5432;Database=solsadex;Uid=solsadex;Pwd=solsadex;"
-
     ''' <summary>
     ''' Runs Test on a project read from an XML DataSet file whose sheet People holds (1 Ann 31),
     ''' (2 O'Brien null), (null Cy 25), (4 Dee 50), mapped to the columns id, [full name] and age,
     ''' with the GenerateSQL form opened by the ribbon button.
     ''' </summary>
     Private Shared Sub WithPeopleSql(ByVal Test As Action(Of DataGrid, GenerateSQL))
-        Dim ds As New DataSet("Data")
-        Dim Tbl As DataTable = ds.Tables.Add("People")
+        Dim Tbl As New DataTable("People")
         Tbl.Columns.Add("Id", GetType(Integer))
         Tbl.Columns.Add("Name", GetType(String))
         Tbl.Columns.Add("Age", GetType(Integer))
@@ -29,27 +24,20 @@ Public Class GenerateSqlTests
         Tbl.Rows.Add(2, "O'Brien", DBNull.Value)
         Tbl.Rows.Add(DBNull.Value, "Cy", 25)
         Tbl.Rows.Add(4, "Dee", 50)
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexSql_" & Guid.NewGuid().ToString("N") & ".xml")
-        ds.WriteXml(Filename, XmlWriteMode.WriteSchema)
+        Dim Filename As String = WriteXmlFile("Sql", Tbl)
         Try
             Using frm As New DataManager
-                GetType(DataManager).GetMethod("NewProject_FromXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Filename})
-                Dim grd As DataGrid = CType(CType(frm.tabMain.Tabs(0), SuperTabItem).AttachedControl.Controls(0), DataGrid)
+                OpenXmlProject(frm, Filename)
+                Dim grd As DataGrid = GridOf(frm, 0)
                 grd.DataSheet.Mappings(0).TargetName = "id"
                 grd.DataSheet.Mappings(1).TargetName = "full name"
                 grd.DataSheet.Mappings(2).TargetName = "age"
-                Test(grd, OpenGenerateSql(frm))
+                Test(grd, ClickOpening(Of GenerateSQL)(frm.biGenerateSQL))
             End Using
         Finally
             File.Delete(Filename)
         End Try
     End Sub
-
-    ''' <summary>Clicks "SQL" and returns the form it shows.</summary>
-    Private Shared Function OpenGenerateSql(ByVal frm As DataManager) As GenerateSQL
-        ClickItem(frm.biGenerateSQL)
-        Return Application.OpenForms.OfType(Of GenerateSQL)().Single()
-    End Function
 
     <Fact>
     Public Sub DisplayBelow_ShowsInsertStatementsForEveryRow()
@@ -74,7 +62,7 @@ Public Class GenerateSqlTests
                     gs.btnClose.PerformClick()
                     Assert.True(gs.IsDisposed)
                 Finally
-                    If Not gs.IsDisposed Then gs.Close()
+                    CloseForm(gs)
                 End Try
             End Sub)
     End Sub
@@ -85,7 +73,7 @@ Public Class GenerateSqlTests
     ''' </summary>
     <Fact>
     Public Sub SaveToFile_WritesUpdateStatementsOfTheSelection()
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexSql_" & Guid.NewGuid().ToString("N") & ".sql")
+        Dim Filename As String = TempName("Sql", ".sql")
         Try
             WithPeopleSql(
                 Sub(grd, gs)
@@ -128,13 +116,13 @@ Public Class GenerateSqlTests
     <Fact>
     Public Sub DisplayBelow_OverFiveHundredRows_AsksFirst()
         Using frm As New DataManager
-            Dim grd As DataGrid = CType(CType(frm.tabMain.Tabs(0), SuperTabItem).AttachedControl.Controls(0), DataGrid)
+            Dim grd As DataGrid = GridOf(frm, 0)
             grd.DataSheet.DataSource = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT g AS n FROM generate_series(1, 501) AS g"}
             Assert.Empty(Answering(Sub() ClickItem(frm.biRefreshData), "OK"))
             Assert.Equal(502, grd.grdData.Rows.Count)
             grd.DataSheet.Mappings(0).TargetName = "n"
 
-            Dim gs As GenerateSQL = OpenGenerateSql(frm)
+            Dim gs As GenerateSQL = ClickOpening(Of GenerateSQL)(frm.biGenerateSQL)
             Try
                 gs.txtTablename.Text = "numbers"
                 Assert.Equal({"Large Batch Request"}, Answering(Sub() gs.btnDisplaySQL.PerformClick(), "Cancel"))

@@ -19,7 +19,7 @@ Public Class GridTests
         tbl.Rows.Add("Bob", 42)
         tbl.Rows.Add("Cleo", 27)
         frm.Show()
-        Dim grd As DataGrid = CType(CType(frm.tabMain.SelectedTab, SuperTabItem).AttachedControl.Controls(0), DataGrid)
+        Dim grd As DataGrid = SelectedGrid(frm)
         grd.ReloadFromSource(tbl)
         Return grd
     End Function

@@ -1,7 +1,6 @@
 Imports System.Data.Odbc
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports BrareNex.Libraries
 Imports BrareNex.SharedControls
 Imports DevComponents.DotNetBar
@@ -14,27 +13,7 @@ Imports Xunit
 ''' </summary>
 Public Class SheetTests
 
-    Private Const PgConnection As String = "Driver={PostgreSQL Unicode};Server=localhost;Port=5432;Database=solsadex;Uid=solsadex;Pwd=solsadex;"
-
 #Region " Helpers "
-
-    Private Shared Function SelectedGrid(ByVal frm As DataManager) As DataGrid
-        Return CType(frm.tabMain.SelectedTab.AttachedControl.Controls(0), DataGrid)
-    End Function
-
-    ''' <summary>Writes the tables as an XML DataSet file in the temp folder; returns its path.</summary>
-    Private Shared Function WriteXml(ByVal ParamArray Tables() As DataTable) As String
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexSheet_" & Guid.NewGuid().ToString("N") & ".xml")
-        SaveXml(Filename, Tables)
-        Return Filename
-    End Function
-
-    ''' <summary>Writes (or overwrites) the XML DataSet file with the tables.</summary>
-    Private Shared Sub SaveXml(ByVal Filename As String, ByVal ParamArray Tables() As DataTable)
-        Dim ds As New DataSet("Data")
-        ds.Tables.AddRange(Tables)
-        ds.WriteXml(Filename, XmlWriteMode.WriteSchema)
-    End Sub
 
     ''' <summary>A table Name (String), Age (Integer) with the given rows; Nothing gives a null age.</summary>
     Private Shared Function People(ByVal TableName As String, ByVal ParamArray Rows()() As Object) As DataTable
@@ -47,11 +26,6 @@ Public Class SheetTests
         Return t
     End Function
 
-    ''' <summary>A new project read from the XML file, as the File menu's "From XML File" does.</summary>
-    Private Shared Sub OpenXmlProject(ByVal frm As DataManager, ByVal Filename As String)
-        GetType(DataManager).GetMethod("NewProject_FromXML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Filename})
-    End Sub
-
     ''' <summary>
     ''' Runs Action while a timer answers the connection builder the way a user does: it picks the
     ''' source type of Conn, types its connection string and select and clicks OK (Cancel when Conn
@@ -61,33 +35,29 @@ Public Class SheetTests
     Private Shared Function Building(ByVal Action As Action, ByVal Conn As dbConnection) As List(Of String)
         Dim Seen As New List(Of String)
         Dim Answered As New HashSet(Of Form)
-        Using tmr As New Timer With {.Interval = 50}
-            AddHandler tmr.Tick,
-                Sub()
-                    For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
-                        If Not frm.Modal OrElse Answered.Contains(frm) Then Continue For
-                        Answered.Add(frm)
-                        Seen.Add(frm.Text)
-                        Dim Buttons As List(Of Button) = frm.Controls.OfType(Of Button).ToList
-                        If TypeOf frm Is dbConnectionBuilder AndAlso Conn IsNot Nothing Then
-                            frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = Conn.DataSourceType
-                            frm.Controls.OfType(Of TextBox).First(Function(t) Not t.Multiline).Text = Conn.ConnectionString
-                            If Conn.DataSourceType = DataSourceTypeEnum.Sql Then
-                                frm.Controls.OfType(Of TextBox).First(Function(t) t.Multiline).Text = Conn.SqlSelect
-                            Else
-                                frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Conn.SqlSelect
-                            End If
-                            Buttons.First(Function(b) b.Text = "OK").PerformClick()
-                        ElseIf TypeOf frm Is dbConnectionBuilder Then
-                            Buttons.First(Function(b) b.Text = "Cancel").PerformClick()
+        Ticking(Action,
+            Sub()
+                For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                    If Not frm.Modal OrElse Answered.Contains(frm) Then Continue For
+                    Answered.Add(frm)
+                    Seen.Add(frm.Text)
+                    Dim Buttons As List(Of Button) = frm.Controls.OfType(Of Button).ToList
+                    If TypeOf frm Is dbConnectionBuilder AndAlso Conn IsNot Nothing Then
+                        frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = Conn.DataSourceType
+                        frm.Controls.OfType(Of TextBox).First(Function(t) Not t.Multiline).Text = Conn.ConnectionString
+                        If Conn.DataSourceType = DataSourceTypeEnum.Sql Then
+                            frm.Controls.OfType(Of TextBox).First(Function(t) t.Multiline).Text = Conn.SqlSelect
                         Else
-                            Buttons.First.PerformClick()
+                            frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Conn.SqlSelect
                         End If
-                    Next
-                End Sub
-            tmr.Start()
-            Action()
-        End Using
+                        Buttons.First(Function(b) b.Text = "OK").PerformClick()
+                    ElseIf TypeOf frm Is dbConnectionBuilder Then
+                        Buttons.First(Function(b) b.Text = "Cancel").PerformClick()
+                    Else
+                        Buttons.First.PerformClick()
+                    End If
+                Next
+            End Sub)
         Return Seen
     End Function
 
@@ -114,16 +84,8 @@ Public Class SheetTests
         Dim Tbl As String = "sheettest_" & Guid.NewGuid().ToString("N")
         Using cn As New OdbcConnection(PgConnection)
             cn.Open()
-            Using cmd As New OdbcCommand("CREATE TABLE " & Tbl & " (id integer, name varchar(20))", cn)
-                cmd.ExecuteNonQuery()
-            End Using
-            Using cmd As New OdbcCommand("INSERT INTO " & Tbl & " (id, name) VALUES (?, ?), (?, ?)", cn)
-                cmd.Parameters.AddWithValue("a", 1)
-                cmd.Parameters.AddWithValue("b", "Ann")
-                cmd.Parameters.AddWithValue("c", 2)
-                cmd.Parameters.AddWithValue("d", "Bob")
-                cmd.ExecuteNonQuery()
-            End Using
+            Execute(cn, "CREATE TABLE " & Tbl & " (id integer, name varchar(20))")
+            Execute(cn, "INSERT INTO " & Tbl & " (id, name) VALUES (?, ?), (?, ?)", 1, "Ann", 2, "Bob")
         End Using
         Try
             Using frm As New DataManager
@@ -145,18 +107,13 @@ Public Class SheetTests
                 Assert.True(grd.DataSheet.Mappings(1).UseQuotes)
             End Using
         Finally
-            Using cn As New OdbcConnection(PgConnection)
-                cn.Open()
-                Using cmd As New OdbcCommand("DROP TABLE " & Tbl, cn)
-                    cmd.ExecuteNonQuery()
-                End Using
-            End Using
+            DropTable(Tbl)
         End Try
     End Sub
 
     <Fact>
     Public Sub NewSheet_FromExcel_LoadsTheWorksheet()
-        Dim Filename As String = Path.Combine(Path.GetTempPath(), "SolsaDexSheet_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim Filename As String = TempName("Sheet", ".xlsx")
         Using eng As New Syncfusion.XlsIO.ExcelEngine
             Dim wb As Syncfusion.XlsIO.IWorkbook = eng.Excel.Workbooks.Create({"Notes", "Stock"})
             wb.Version = Syncfusion.XlsIO.ExcelVersion.Excel2010
@@ -190,7 +147,7 @@ Public Class SheetTests
     <Fact>
     Public Sub NewSheet_FromXml_TakesTheFirstFreeSheetNumber()
         ' Two tabs, one already named "Sheet3": numbering starts at Sheet3 and skips it.
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}), People("Sheet3"))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}), People("Sheet3"))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -215,7 +172,7 @@ Public Class SheetTests
 
     <Fact>
     Public Sub CopySheet_CopiesSettingsUnloadedAndOpensSettings()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -255,7 +212,7 @@ Public Class SheetTests
 
     <Fact>
     Public Sub RemoveSheet_AsksFirstAndKeepsTheLastSheet()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}), People("Staff"))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}), People("Staff"))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -279,7 +236,7 @@ Public Class SheetTests
 
     <Fact>
     Public Sub ClosingTheLastTab_LeavesANewEmptySheet1()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -305,8 +262,8 @@ Public Class SheetTests
 
     <Fact>
     Public Sub SheetSettings_AppliesEditsAndReloadsFromTheNewSource()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
-        Dim NewSource As String = WriteXml(People("Crew", {"Cy", Nothing}, {"Di", 25}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
+        Dim NewSource As String = WriteXmlFile("Sheet", People("Crew", {"Cy", Nothing}, {"Di", 25}))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -353,7 +310,7 @@ Public Class SheetTests
 
     <Fact>
     Public Sub SheetSettings_ClearMappings_EmptiesThemOnOkOnly()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -379,7 +336,7 @@ Public Class SheetTests
 
     <Fact>
     Public Sub RefreshData_BothButtonsRereadTheSource()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -406,7 +363,7 @@ Public Class SheetTests
 
     <Fact>
     Public Sub RefreshData_FromAMissingSource_ShowsTheErrorAndKeepsTheGrid()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
         Using frm As New DataManager
             OpenXmlProject(frm, Filename)
             File.Delete(Filename)
@@ -422,8 +379,8 @@ Public Class SheetTests
 
     <Fact>
     Public Sub LoadFrom_ShowsTheOtherSourceAndKeepsTheSettings()
-        Dim Filename As String = WriteXml(People("People", {"Ann", 31}))
-        Dim Other As String = WriteXml(People("Crew", {"Cy", 7}, {"Di", 25}))
+        Dim Filename As String = WriteXmlFile("Sheet", People("People", {"Ann", 31}))
+        Dim Other As String = WriteXmlFile("Sheet", People("Crew", {"Cy", 7}, {"Di", 25}))
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)

@@ -2,8 +2,9 @@ Imports System.Linq
 Imports System.Reflection
 
 ''' <summary>
-''' What a user does in a test: clicks a ribbon or menu item, and answers the message boxes and
-''' other modal forms the program opens by clicking their buttons.
+''' What a user does in a test: clicks a ribbon or menu item, answers the message boxes and
+''' other modal forms the program opens by clicking their buttons, and closes forms. Where a
+''' test cannot click (the open file dialogs), it calls the main window's method behind the click.
 ''' </summary>
 Friend Module UserActions
 
@@ -23,23 +24,55 @@ Friend Module UserActions
     Public Function Answering(ByVal Action As Action, ByVal ParamArray Answers() As String) As List(Of String)
         Dim Seen As New List(Of String)
         Dim Pending As New Queue(Of String)(Answers)
+        Ticking(Action,
+            Sub()
+                For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                    If Not frm.Modal OrElse Pending.Count = 0 Then Continue For
+                    Dim btn As Button = FindButton(frm, Pending.Peek)
+                    If btn Is Nothing Then Continue For
+                    Pending.Dequeue()
+                    Seen.Add(frm.Text)
+                    btn.PerformClick()
+                Next
+            End Sub)
+        Return Seen
+    End Function
+
+    ''' <summary>
+    ''' Runs Action while a timer runs Tick every 50 ms: Tick can answer the modal forms Action
+    ''' opens, as their message loops run it.
+    ''' </summary>
+    Public Sub Ticking(ByVal Action As Action, ByVal Tick As Action)
         Using tmr As New Timer With {.Interval = 50}
-            AddHandler tmr.Tick,
-                Sub()
-                    For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
-                        If Not frm.Modal OrElse Pending.Count = 0 Then Continue For
-                        Dim btn As Button = FindButton(frm, Pending.Peek)
-                        If btn Is Nothing Then Continue For
-                        Pending.Dequeue()
-                        Seen.Add(frm.Text)
-                        btn.PerformClick()
-                    Next
-                End Sub
+            AddHandler tmr.Tick, Sub() Tick()
             tmr.Start()
             Action()
         End Using
-        Return Seen
+    End Sub
+
+    ''' <summary>Clicks the item and returns the one open form of type T it showed.</summary>
+    Public Function ClickOpening(Of T As Form)(ByVal Item As DevComponents.DotNetBar.BaseItem) As T
+        ClickItem(Item)
+        Return Application.OpenForms.OfType(Of T).Single
     End Function
+
+    ''' <summary>Closes the form unless it has closed itself.</summary>
+    Public Sub CloseForm(ByVal frm As Form)
+        If Not frm.IsDisposed Then frm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Calls a private method of the main window, for the jobs whose dialogs a test cannot answer
+    ''' (the open file dialogs) and for the steps the program takes behind them.
+    ''' </summary>
+    Public Sub CallPrivate(ByVal frm As SolsaDex.DataManager, ByVal Name As String, ByVal ParamArray Args() As Object)
+        GetType(SolsaDex.DataManager).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Args)
+    End Sub
+
+    ''' <summary>A new project read from the XML file, as the File menu's "From XML File" does.</summary>
+    Public Sub OpenXmlProject(ByVal frm As SolsaDex.DataManager, ByVal Filename As String)
+        CallPrivate(frm, "NewProject_FromXML", Filename)
+    End Sub
 
     Private Function FindButton(ByVal Parent As Control, ByVal Caption As String) As Button
         For Each c As Control In Parent.Controls
