@@ -193,6 +193,20 @@ namespace DorteRix.Controls.Bars.Tests
          Assert.Equal(type, licenseException.LicensedType);
       }
 
+      /// <summary>
+      /// A subclass carries no licence provider of its own; it is checked as the licensed control.
+      /// </summary>
+      private class SubclassedButtonBar : ButtonBar
+      {
+      }
+
+      [Fact]
+      public void SubclassConstructionThrowsLicenseExceptionOfTheLicensedControl()
+      {
+         LicenseException exception = Assert.Throws<LicenseException>(() => new SubclassedButtonBar());
+         Assert.Equal(typeof(ButtonBar), exception.LicensedType);
+      }
+
       [Fact]
       public void TaskBarReportsLicenseExceptionAndHasNoLicence()
       {

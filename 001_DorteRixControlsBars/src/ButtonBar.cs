@@ -68,7 +68,7 @@ namespace DorteRix.Controls.Bars
             // Initialised stays false while the constructor runs, so the setters and OnLayout do
             // not lay out or process docking on a half-built control.
             Initialised = false;
-            License = LicenseManager.Validate(GetType(), this) as DorteRixLicense;
+            License = LicenseManager.Validate(typeof(ButtonBar), this) as DorteRixLicense;
 
             SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             SetStyle(ControlStyles.AllPaintingInWmPaint, true);

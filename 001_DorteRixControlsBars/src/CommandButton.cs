@@ -86,7 +86,7 @@ namespace DorteRix.Controls.Bars
 		/// </summary>
 		public CommandButton() : base()
 		{
-			License = LicenseManager.Validate(GetType(), this) as DorteRixLicense;
+			License = LicenseManager.Validate(typeof(CommandButton), this) as DorteRixLicense;
 			Initialised = false;
 			// This call is required by the Windows.Forms Designer.
 			InitializeComponent();

@@ -44,7 +44,7 @@ namespace DorteRix.Controls.Bars
         {
             // The license is validated before anything else so an unlicensed use fails before any
             // initialisation work is done.
-            License = LicenseManager.Validate(this.GetType(), this) as DorteRixLicense;
+            License = LicenseManager.Validate(typeof(CommandLink), this) as DorteRixLicense;
             // Initialised stays false while the constructor runs and is set true only at the end,
             // marking the control as still being set up.
             Initialised = false;

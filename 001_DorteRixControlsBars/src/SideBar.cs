@@ -129,7 +129,7 @@ namespace DorteRix.Controls.Bars
             SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             UpdateStyles();
 
-            License = LicenseManager.Validate(GetType(), this) as DorteRixLicense;
+            License = LicenseManager.Validate(typeof(SideBar), this) as DorteRixLicense;
 
             InitializeComponent();
             pParentFormEventGenerator = new ParentFormEventGenerator(this,

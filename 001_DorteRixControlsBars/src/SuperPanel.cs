@@ -976,7 +976,7 @@ namespace DorteRix.Controls.Bars
 				SetStyle(ControlStyles.SupportsTransparentBackColor, true);
 				UpdateStyles();
 				
-				pLicense = LicenseManager.Validate(this.GetType(), this) as DorteRixLicense;
+				pLicense = LicenseManager.Validate(typeof(SuperPanel), this) as DorteRixLicense;
 
 				//Color
 				this.BackColor = Color.Transparent;			

@@ -166,7 +166,7 @@ namespace DorteRix.Controls.Bars
         {
 			try 
 			{
-				this.License = System.ComponentModel.LicenseManager.Validate(this.GetType(), this) as DorteRixLicense;
+				this.License = System.ComponentModel.LicenseManager.Validate(typeof(TaskBar), this) as DorteRixLicense;
 
 				// Initialised stays false during setup so that layout and size handlers ignore
 				// changes made during construction.
