@@ -1,6 +1,5 @@
 Imports System.Data.Odbc
 Imports System.IO
-Imports System.Linq
 Imports BrareNex.Libraries
 Imports DevComponents.DotNetBar
 Imports SolsaDex

@@ -1,4 +1,3 @@
-Imports System.Data
 Imports BrareNex.Libraries
 
 Partial Public Class DataSheet

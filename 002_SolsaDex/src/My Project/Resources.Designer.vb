@@ -7,10 +7,7 @@
 ' </auto-generated>
 '------------------------------------------------------------------------------
 
-Option Strict On
-Option Explicit On
 
-Imports System
 
 Namespace My.Resources
 
