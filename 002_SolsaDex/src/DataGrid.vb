@@ -452,8 +452,8 @@ Public Class DataGrid
             ' for both.
             If sqlVals <> "" Then Comma = ", "
 
-            ' NullSQL is used when the column is not found or the cell's UserData is DBNull. If
-            ' NullSQL is also empty, the column is left out entirely.
+            ' NullSQL is used when the column is not found or the cell's UserData is DBNull or
+            ' unset. If NullSQL is also empty, the column is left out entirely.
             ColValue = df.Mappings(MapIndx).NullSQL
             ColIndex = df.Mappings(MapIndx).SourceIndex
             If df.Mappings(MapIndx).SourceName <> "" Then
@@ -461,7 +461,7 @@ Public Class DataGrid
             End If
             ' A result of 0 (the header column) or -1 (no column by that name) keeps NullSQL.
             If ColIndex > 0 Then
-                If Not IsDBNull(grdData.GetUserData(Row, ColIndex)) Then
+                If Not IsDBNull(grdData.GetUserData(Row, ColIndex)) AndAlso grdData.GetUserData(Row, ColIndex) IsNot Nothing Then
                     If df.Mappings(MapIndx).UseQuotes Then
                         ' Single quotes are doubled and the value is trimmed, so O'Brien becomes
                         ' 'O''Brien'.
@@ -848,7 +848,7 @@ Public Class DataGrid
                 If grdData.GetDataDisplay(rw, ColumnName).ToString.Trim.ToLower.Contains(SearchText.ToLower) Then
                     frc = New C1.Win.C1FlexGrid.RowColEventArgs(rw, grdData.Cols.IndexOf(ColumnName))
                     If DoReplace > 0 Then
-                        grdData.SetData(frc.Row, frc.Col, grdData.GetDataDisplay(frc.Row, frc.Col).Replace(SearchText, ReplaceText))
+                        grdData.SetData(frc.Row, frc.Col, Replace(grdData.GetDataDisplay(frc.Row, frc.Col), SearchText, ReplaceText, Compare:=CompareMethod.Text))
                         grdData.SetUserData(frc.Row, frc.Col, grdData.GetData(frc.Row, frc.Col))
                     End If
                 End If
@@ -857,7 +857,7 @@ Public Class DataGrid
                     If grdData.GetDataDisplay(rw, col).ToString.Trim.ToLower.Contains(SearchText.ToLower) Then
                         frc = New C1.Win.C1FlexGrid.RowColEventArgs(rw, col)
                         If DoReplace > 0 Then
-                            grdData.SetData(frc.Row, frc.Col, grdData.GetDataDisplay(frc.Row, frc.Col).Replace(SearchText, ReplaceText))
+                            grdData.SetData(frc.Row, frc.Col, Replace(grdData.GetDataDisplay(frc.Row, frc.Col), SearchText, ReplaceText, Compare:=CompareMethod.Text))
                             grdData.SetUserData(frc.Row, frc.Col, grdData.GetData(frc.Row, frc.Col))
                         End If
                         ' No and Replace_One stop at the first hit. Replace_All runs through every
@@ -875,9 +875,9 @@ Public Class DataGrid
             End If
         Next
 
-        ' When nothing turns up below a start row greater than 1, the search runs once more from
+        ' When nothing turns up after a start other than the top, the search runs once more from
         ' the top. The recursive call starts at row 0, so it cannot recurse again.
-        If frc Is Nothing AndAlso rwCurr > 1 AndAlso DoReplace < DoReplaceEnum.Replace_All Then
+        If frc Is Nothing AndAlso (rwCurr > 0 OrElse colCurr > 0) AndAlso DoReplace < DoReplaceEnum.Replace_All Then
             frc = FindReplace(SearchText, ColumnName, DoReplace, ReplaceText, True)
         End If
 

@@ -253,6 +253,9 @@ Public Class DataManager
 
         Catch ex As Exception
             ErrorBox.Show(ex, "Error Opening Project", Nothing)
+        Finally
+            'If left with nothing, create a new tab
+            If tabMain.Tabs.Count = 0 Then NewProject()
         End Try
     End Sub
     Private Sub biSaveProject_Click(sender As System.Object, e As System.EventArgs) Handles biSaveProject.Click

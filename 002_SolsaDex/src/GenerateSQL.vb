@@ -37,7 +37,7 @@ Friend Class GenerateSQL
       Try
          ' Only a full-grid run is checked against the 500-row limit. Yes saves to a file instead,
          ' Cancel stops, and No goes on to show the statements below.
-         If chkSelectionOnly.Checked = False AndAlso ParentCtl.grdData.Rows.Count > 500 Then
+         If chkSelectionOnly.Checked = False AndAlso ParentCtl.grdData.Rows.Count - 1 > 500 Then
             Dim result As MsgBoxResult = MsgBox("There are more than 500 statements that will be generated which may take a long time to display.  Would you rather like to save them to file?", MsgBoxStyle.Question + MsgBoxStyle.YesNoCancel, "Large Batch Request")
 
             Select Case result
