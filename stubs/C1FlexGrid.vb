@@ -124,6 +124,14 @@ Namespace C1.Win.C1FlexGrid
             Next
         End Sub
 
+        ''' <summary>
+        ''' Called by Rows and Cols before they remove one: an edit open in the view is stored while
+        ''' its cell is still the one the view shows.
+        ''' </summary>
+        Friend Sub CommitEdit()
+            If pView.IsCurrentCellInEditMode Then pView.EndEdit()
+        End Sub
+
         ''' <summary>Called by Rows, Cols and Column whenever the layout changes.</summary>
         Friend Sub LayoutChanged()
             If pUpdating = 0 Then RefreshView()
@@ -446,16 +454,28 @@ Namespace C1.Win.C1FlexGrid
         ''' <summary>
         ''' The view. Ctrl+0 outside an edit goes to the grid's KeyDown alone, before the view sees it:
         ''' the view would take it as typing (start an edit) and blank the cell after a KeyDown handler
-        ''' has set it.
+        ''' has set it. The character and key messages that follow it, up to the 0 key's release, are
+        ''' dropped too, as the view would start an edit on them.
         ''' </summary>
         Private Class GridView
             Inherits DataGridView
+
+            Private pTookCtrl0 As Boolean = False
 
             Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
                 If IsCurrentCellInEditMode OrElse (keyData <> (Keys.Control Or Keys.D0) AndAlso keyData <> (Keys.Control Or Keys.NumPad0)) Then
                     Return MyBase.ProcessCmdKey(msg, keyData)
                 End If
+                pTookCtrl0 = True
                 CType(Parent, C1FlexGrid).OnKeyDown(New KeyEventArgs(keyData))
+                Return True
+            End Function
+
+            Protected Overrides Function ProcessKeyEventArgs(ByRef m As Message) As Boolean
+                If Not pTookCtrl0 Then Return MyBase.ProcessKeyEventArgs(m)
+                ' WM_KEYUP of the 0 key ends the key press.
+                Dim Key As Keys = CType(m.WParam.ToInt32, Keys)
+                If m.Msg = &H101 AndAlso (Key = Keys.D0 OrElse Key = Keys.NumPad0) Then pTookCtrl0 = False
                 Return True
             End Function
         End Class

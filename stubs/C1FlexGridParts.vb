@@ -73,6 +73,7 @@ Namespace C1.Win.C1FlexGrid
         End Property
 
         Public Sub Remove(ByVal index As Integer)
+            pGrid.CommitEdit()
             pList.RemoveAt(index)
             pGrid.LayoutChanged()
         End Sub
@@ -224,6 +225,7 @@ Namespace C1.Win.C1FlexGrid
         End Function
 
         Public Sub Remove(ByVal index As Integer)
+            pGrid.CommitEdit()
             For Each r As Row In pGrid.Rows.All
                 r.Cells.RemoveAt(index)
                 r.CellUserData.RemoveAt(index)

@@ -84,7 +84,7 @@ Namespace Syncfusion.XlsIO
 
         ''' <summary>The format is read from the file itself, so version is not needed.</summary>
         Public Function Open(ByVal file As String, ByVal version As ExcelVersion) As IWorkbook
-            Dim wb As New XlsWorkbook(Me, NP.WorkbookFactory.Create(New MemoryStream(IO.File.ReadAllBytes(file))), file)
+            Dim wb As New XlsWorkbook(Me, NP.WorkbookFactory.Create(New MemoryStream(IO.File.ReadAllBytes(file))))
             pOpen.Add(wb)
             Return wb
         End Function
@@ -155,12 +155,12 @@ Namespace Syncfusion.XlsIO
     ''' <summary>A block of cells; rows and columns are 1-based. Setting a value sets every cell in it.</summary>
     Public Interface IRange
         Default ReadOnly Property Item(ByVal row As Integer, ByVal column As Integer) As IRange
-        Property Text As String
+        WriteOnly Property Text As String
         ''' <summary>Sets the value and a date format.</summary>
-        Property DateTime As Date
-        Property IndentLevel As Integer
-        Property WrapText As Boolean
-        Property HorizontalAlignment As ExcelHAlign
+        WriteOnly Property DateTime As Date
+        WriteOnly Property IndentLevel As Integer
+        WriteOnly Property WrapText As Boolean
+        WriteOnly Property HorizontalAlignment As ExcelHAlign
         ReadOnly Property CellStyle As RangeStyle
         ''' <summary>Draws the outline of the block.</summary>
         Sub BorderAround(ByVal lineStyle As ExcelLineStyle, ByVal color As Color)
@@ -180,10 +180,7 @@ Namespace Syncfusion.XlsIO
             pCell = New XlsRange(pSheet, row, column, row, column)
         End Sub
 
-        Public Property Text As String
-            Get
-                Return pCell.Text
-            End Get
+        Public WriteOnly Property Text As String
             Set(value As String)
                 pCell.Text = value
             End Set
@@ -197,20 +194,14 @@ Namespace Syncfusion.XlsIO
             pRange = Range
         End Sub
 
-        Public Property HorizontalAlignment As ExcelHAlign
-            Get
-                Return pRange.HorizontalAlignment
-            End Get
+        Public WriteOnly Property HorizontalAlignment As ExcelHAlign
             Set(value As ExcelHAlign)
                 pRange.HorizontalAlignment = value
             End Set
         End Property
 
         ''' <summary>The fill colour (solid).</summary>
-        Public Property Color As Color
-            Get
-                Return pRange.FirstKey.Fill
-            End Get
+        Public WriteOnly Property Color As Color
             Set(value As Color)
                 pRange.Restyle(Sub(k, r, c) k.Fill = value)
             End Set
@@ -230,19 +221,13 @@ Namespace Syncfusion.XlsIO
             pRange = Range
         End Sub
 
-        Public Property RGBColor As Color
-            Get
-                Return pRange.FirstKey.FontColor
-            End Get
+        Public WriteOnly Property RGBColor As Color
             Set(value As Color)
                 pRange.Restyle(Sub(k, r, c) k.FontColor = value)
             End Set
         End Property
 
-        Public Property Bold As Boolean
-            Get
-                Return pRange.FirstKey.Bold
-            End Get
+        Public WriteOnly Property Bold As Boolean
             Set(value As Boolean)
                 pRange.Restyle(Sub(k, r, c) k.Bold = value)
             End Set

@@ -37,7 +37,6 @@ Namespace Syncfusion.XlsIO
         Private pNames As String()
         Private pBook As NP.IWorkbook = Nothing
         Private pVersion As ExcelVersion = ExcelVersion.Excel2010
-        Private pFile As String = ""
         Private pSheets As List(Of XlsWorksheet) = Nothing
         Private pStyles As New Dictionary(Of String, NP.ICellStyle)
         Private pKeys As New Dictionary(Of Short, XlsStyleKey)
@@ -48,10 +47,9 @@ Namespace Syncfusion.XlsIO
             pNames = Names
         End Sub
 
-        Friend Sub New(ByVal Owner As WorkbookCollection, ByVal Book As NP.IWorkbook, ByVal File As String)
+        Friend Sub New(ByVal Owner As WorkbookCollection, ByVal Book As NP.IWorkbook)
             pOwner = Owner
             pBook = Book
-            pFile = File
             pVersion = If(TypeOf Book Is HSSFWorkbook, ExcelVersion.Excel97to2003, ExcelVersion.Excel2010)
         End Sub
 
@@ -105,7 +103,6 @@ Namespace Syncfusion.XlsIO
             Using fs As New FileStream(file, FileMode.Create, FileAccess.Write)
                 Book.Write(fs)
             End Using
-            pFile = file
         End Sub
 
         ''' <summary>SaveAsXLS saves the workbook (not a template), in the format Version gives.</summary>
@@ -118,9 +115,8 @@ Namespace Syncfusion.XlsIO
             pOwner.Closed(Me)
         End Sub
 
-        ''' <summary>With saveChanges, saves to the file it was opened from or last saved to first.</summary>
+        ''' <summary>The program closes without saving changes only.</summary>
         Public Sub Close(ByVal saveChanges As Boolean) Implements IWorkbook.Close
-            If saveChanges Then SaveAs(pFile)
             Close()
         End Sub
 
@@ -282,9 +278,10 @@ Namespace Syncfusion.XlsIO
             RowAt(row, True).ZeroHeight = (height = 0)
         End Sub
 
+        ''' <summary>Only its indexer is used, so its own block is empty and reaching a cell scans nothing.</summary>
         Public ReadOnly Property Range As IRange Implements IWorksheet.Range
             Get
-                Return UsedRange
+                Return New XlsRange(Me, 1, 1, 0, 0)
             End Get
         End Property
 
@@ -364,16 +361,6 @@ Namespace Syncfusion.XlsIO
             Next
         End Function
 
-        Private Function FirstCell() As NP.ICell
-            Return pSheet.CellAt(Row, Column, False)
-        End Function
-
-        ''' <summary>The style settings of the top-left cell.</summary>
-        Friend Function FirstKey() As XlsStyleKey
-            If FirstCell() Is Nothing Then Return New XlsStyleKey
-            Return pSheet.Book.KeyOf(FirstCell.CellStyle)
-        End Function
-
         ''' <summary>Changes the style settings of each cell; Change gets the key, row and column.</summary>
         Friend Sub Restyle(ByVal Change As Action(Of XlsStyleKey, Integer, Integer))
             For r As Integer = Row To LastRow
@@ -386,12 +373,8 @@ Namespace Syncfusion.XlsIO
             Next
         End Sub
 
-        ''' <summary>Get: the top-left cell as Excel shows it. Set: the text goes in as text.</summary>
-        Public Property Text As String Implements IRange.Text
-            Get
-                If FirstCell() Is Nothing Then Return ""
-                Return New NP.DataFormatter(CultureInfo.CurrentCulture).FormatCellValue(FirstCell)
-            End Get
+        ''' <summary>The text goes in as text.</summary>
+        Public WriteOnly Property Text As String Implements IRange.Text
             Set(value As String)
                 For Each Cell As NP.ICell In Cells()
                     Cell.SetCellValue(value)
@@ -399,10 +382,7 @@ Namespace Syncfusion.XlsIO
             End Set
         End Property
 
-        Public Property DateTime As Date Implements IRange.DateTime
-            Get
-                Return FirstCell.DateCellValue
-            End Get
+        Public WriteOnly Property DateTime As Date Implements IRange.DateTime
             Set(value As Date)
                 For Each Cell As NP.ICell In Cells()
                     Cell.SetCellValue(value)
@@ -412,28 +392,19 @@ Namespace Syncfusion.XlsIO
             End Set
         End Property
 
-        Public Property IndentLevel As Integer Implements IRange.IndentLevel
-            Get
-                Return FirstKey.Indent
-            End Get
+        Public WriteOnly Property IndentLevel As Integer Implements IRange.IndentLevel
             Set(value As Integer)
                 Restyle(Sub(k, r, c) k.Indent = value)
             End Set
         End Property
 
-        Public Property WrapText As Boolean Implements IRange.WrapText
-            Get
-                Return FirstKey.Wrap
-            End Get
+        Public WriteOnly Property WrapText As Boolean Implements IRange.WrapText
             Set(value As Boolean)
                 Restyle(Sub(k, r, c) k.Wrap = value)
             End Set
         End Property
 
-        Public Property HorizontalAlignment As ExcelHAlign Implements IRange.HorizontalAlignment
-            Get
-                Return FirstKey.HAlign
-            End Get
+        Public WriteOnly Property HorizontalAlignment As ExcelHAlign Implements IRange.HorizontalAlignment
             Set(value As ExcelHAlign)
                 Restyle(Sub(k, r, c) k.HAlign = value)
             End Set

@@ -12,7 +12,7 @@ Namespace BrareNex.SharedControls
         Private ReadOnly lblType As New Label With {.Text = "Source Type", .AutoSize = False}
         Private ReadOnly cboType As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
         Private ReadOnly lblConnection As New Label With {.AutoSize = False}
-        Private ReadOnly txtConnection As New TextBox
+        Private WithEvents txtConnection As New TextBox
         Private WithEvents btnBrowse As New Button With {.Text = "Browse..."}
         Private ReadOnly lblSelect As New Label With {.AutoSize = False}
         Private ReadOnly txtSelect As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Vertical, .AcceptsReturn = True}
@@ -78,6 +78,7 @@ Namespace BrareNex.SharedControls
                     lblConnection.Text = "Connection String"
                     lblSelect.Text = "SQL Select"
             End Select
+            ListSourceNames()
         End Sub
 
         Private Property SelectText As String
@@ -103,19 +104,23 @@ Namespace BrareNex.SharedControls
             If dlg.ShowDialog(Me) = DialogResult.OK Then txtConnection.Text = dlg.FileName
         End Sub
 
-        ''' <summary>Lists the file's worksheets or tables when the name box opens.</summary>
-        Private Sub cboSelect_DropDown(ByVal sender As Object, ByVal e As EventArgs) Handles cboSelect.DropDown
+        ''' <summary>
+        ''' Lists the file's worksheets or tables in the name box as soon as the source type or an
+        ''' existing file is set, so the list shows when the box first opens.
+        ''' </summary>
+        Private Sub ListSourceNames() Handles txtConnection.TextChanged
             Dim Current As String = cboSelect.Text
             cboSelect.Items.Clear()
-            If txtConnection.Text.Trim = "" Then Return
-            Try
-                Cursor = Cursors.WaitCursor
-                cboSelect.Items.AddRange(New dbConnection(SourceType, txtConnection.Text.Trim).GetSourceNames().ToArray)
-            Catch ex As Exception
-                ErrorBox.Show(ex, "Error Reading File", Me)
-            Finally
-                Cursor = Cursors.Default
-            End Try
+            If SourceType <> DataSourceTypeEnum.Sql AndAlso IO.File.Exists(txtConnection.Text.Trim) Then
+                Try
+                    Cursor = Cursors.WaitCursor
+                    cboSelect.Items.AddRange(New dbConnection(SourceType, txtConnection.Text.Trim).GetSourceNames().ToArray)
+                Catch ex As Exception
+                    ErrorBox.Show(ex, "Error Reading File", Me)
+                Finally
+                    Cursor = Cursors.Default
+                End Try
+            End If
             cboSelect.Text = Current
         End Sub
 
