@@ -11,16 +11,6 @@ Imports Xunit
 ''' </summary>
 Public Class AddDataTests
 
-    Private Shared Function People(ByVal Name As String) As DataTable
-        Dim Tbl As New DataTable(Name)
-        Tbl.Columns.Add("Id", GetType(Integer))
-        Tbl.Columns.Add("Name", GetType(String))
-        Tbl.Columns.Add("Age", GetType(Integer))
-        Tbl.Rows.Add(1, "Ann", 31)
-        Tbl.Rows.Add(2, "Bob", 42)
-        Return Tbl
-    End Function
-
     Private Shared Function Extra() As DataTable
         Dim Tbl As New DataTable("Extra")
         Tbl.Columns.Add("Id", GetType(Integer))
@@ -40,9 +30,13 @@ Public Class AddDataTests
         Return Enumerable.Range(1, grd.grdData.Rows.Count - 1).Select(Function(r) grd.grdData.GetDataDisplay(r, Col)).ToArray()
     End Function
 
+    ''' <summary>
+    ''' Import Now with the default "Ignore Missing Columns" appends the rows in the grid's columns
+    ''' and stays open. Generate SQL then takes the added rows' unset ages as null.
+    ''' </summary>
     <Fact>
     Public Sub ImportNow_AppendsRowsToTheGridsColumns()
-        Dim Filename As String = WriteXmlFile("AddData", People("People"), Extra())
+        Dim Filename As String = WriteXmlFile("AddData", People("People", {"Ann", 31}, {"Bob", 42}), Extra())
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)
@@ -50,46 +44,27 @@ Public Class AddDataTests
                 Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                 Try
                     Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "Extra"}
-                    ' The default merge option: "Ignore Missing Columns".
                     Click(Prompt.btnImportNow)
 
                     Assert.True(Prompt.Visible)
-                    Assert.Equal(4, grd.grdData.Cols.Count)
-                    Assert.Equal({"1", "2", "3", "4"}, Column(grd, 1))
-                    Assert.Equal({"Ann", "Bob", "Cy", "Dee"}, Column(grd, 2))
-                    Assert.Equal({"31", "42", "", ""}, Column(grd, 3))
-                    Assert.Equal(3, grd.grdData.GetUserData(3, 1))
+                    Assert.Equal(3, grd.grdData.Cols.Count)
+                    Assert.Equal({"Ann", "Bob", "Cy", "Dee"}, Column(grd, 1))
+                    Assert.Equal({"31", "42", "", ""}, Column(grd, 2))
+                    Assert.Equal("Cy", grd.grdData.GetUserData(3, 1))
                 Finally
                     CloseForm(Prompt)
                 End Try
-            End Using
-        Finally
-            File.Delete(Filename)
-        End Try
-    End Sub
 
-    <Fact>
-    Public Sub ImportAndClose_AddsMissingColumns()
-        Dim Filename As String = WriteXmlFile("AddData", People("People"), Extra())
-        Try
-            Using frm As New DataManager
-                OpenXmlProject(frm, Filename)
-                Dim grd As DataGrid = GridOf(frm, 0)
-                Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
+                ' The added rows' ages were never set: the SQL takes them as null.
+                grd.DataSheet.Mappings(0).TargetName = "name"
+                grd.DataSheet.Mappings(1).TargetName = "age"
+                Dim gs As GenerateSQL = ClickOpening(Of GenerateSQL)(frm.biGenerateSQL)
                 Try
-                    Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "Extra"}
-                    Prompt.cboMergeOption.SelectedIndex = 1
-                    Assert.Equal("Add Missing Columns", Prompt.cboMergeOption.SelectedItem.Text)
-                    Click(Prompt.btnOk)
-
-                    Assert.True(Prompt.IsDisposed)
-                    Assert.Equal(5, grd.grdData.Cols.Count)
-                    Assert.Equal("City", grd.grdData.Cols(4).Caption)
-                    Assert.Equal({"", "", "Oslo", "Rome"}, Column(grd, 4))
-                    Assert.Equal({"Ann", "Bob", "Cy", "Dee"}, Column(grd, 2))
-                    Assert.True(grd.DataSheet.Mappings.Contains("City"))
+                    gs.txtTablename.Text = "people"
+                    Click(gs.btnDisplaySQL)
+                    Assert.Equal("INSERT INTO people (name, age) VALUES ('Cy', NULL)", gs.txtSQL.Text.Split({vbCrLf}, StringSplitOptions.None)(2))
                 Finally
-                    CloseForm(Prompt)
+                    CloseForm(gs)
                 End Try
             End Using
         Finally
@@ -98,12 +73,13 @@ Public Class AddDataTests
     End Sub
 
     ''' <summary>
-    ''' The start's empty Sheet1 offers no key column. Import still runs (it used to read the empty
-    ''' key list, fail and do nothing).
+    ''' From the start's empty Sheet1, which offers no key column, Import &amp; Close with "Add
+    ''' Missing Columns" adds the data and its columns (it used to read the empty key list, fail and
+    ''' do nothing). A later source's new column is added after them, empty in the rows already there.
     ''' </summary>
     <Fact>
-    Public Sub ImportIntoSheetWithNoColumns_AddsTheData()
-        Dim Filename As String = WriteXmlFile("AddData", Extra())
+    Public Sub ImportAndClose_AddsMissingColumns()
+        Dim Filename As String = WriteXmlFile("AddData", Extra(), People("People", {"Eve", 29}))
         Try
             Using frm As New DataManager
                 Dim grd As DataGrid = GridOf(frm, 0)
@@ -112,14 +88,28 @@ Public Class AddDataTests
                     Assert.False(Prompt.chkCheckForDuplicates.Enabled)
                     Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "Extra"}
                     Prompt.cboMergeOption.SelectedIndex = 1
+                    Assert.Equal("Add Missing Columns", Prompt.cboMergeOption.SelectedItem.Text)
                     Click(Prompt.btnOk)
-
                     Assert.True(Prompt.IsDisposed)
-                    Assert.Equal({"Id", "Name", "City"}, {grd.grdData.Cols(1).Caption, grd.grdData.Cols(2).Caption, grd.grdData.Cols(3).Caption})
-                    Assert.Equal({"Cy", "Dee"}, Column(grd, 2))
                 Finally
                     CloseForm(Prompt)
                 End Try
+                Assert.Equal({"Id", "Name", "City"}, {1, 2, 3}.Select(Function(c) grd.grdData.Cols(c).Caption))
+                Assert.Equal({"Cy", "Dee"}, Column(grd, 2))
+
+                Prompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
+                Try
+                    Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.DataTable, Filename) With {.SqlSelect = "People"}
+                    Prompt.cboMergeOption.SelectedIndex = 1
+                    Click(Prompt.btnOk)
+                Finally
+                    CloseForm(Prompt)
+                End Try
+                Assert.Equal(5, grd.grdData.Cols.Count)
+                Assert.Equal("Age", grd.grdData.Cols(4).Caption)
+                Assert.Equal({"", "", "29"}, Column(grd, 4))
+                Assert.Equal({"Cy", "Dee", "Eve"}, Column(grd, 2))
+                Assert.True(grd.DataSheet.Mappings.Contains("Age"))
             End Using
         Finally
             File.Delete(Filename)
@@ -127,18 +117,18 @@ Public Class AddDataTests
     End Sub
 
     ''' <summary>
-    ''' Keyed update from a PostgreSQL table whose rows are (2 Robert), (3 Cy), (3 Cyrus), into two
-    ''' sheets holding (1 Ann), (2 Bob): the source key list comes from the combo's button.
+    ''' Keyed update from a PostgreSQL table whose rows are (Bob 43), (Cy 7), (Cy 8), into two
+    ''' sheets holding (Ann 31), (Bob 42): the source key list comes from the combo's button.
     ''' </summary>
     <Fact>
     Public Sub UpdateRowsMatchedByKey_WithAndWithoutCheckForNewDuplicates()
         Dim Tablename As String = "solsadex_adddata_" & Guid.NewGuid().ToString("N")
-        Dim Filename As String = WriteXmlFile("AddData", People("People"), People("People2"))
+        Dim Filename As String = WriteXmlFile("AddData", People("People", {"Ann", 31}, {"Bob", 42}), People("People2", {"Ann", 31}, {"Bob", 42}))
         Using cn As New OdbcConnection(PgConnection)
             cn.Open()
-            Execute(cn, "CREATE TABLE " & Tablename & " (seq serial, id integer, name text)")
-            For Each Row In {New Object() {2, "Robert"}, New Object() {3, "Cy"}, New Object() {3, "Cyrus"}}
-                Execute(cn, "INSERT INTO " & Tablename & " (id, name) VALUES (?, ?)", Row)
+            Execute(cn, "CREATE TABLE " & Tablename & " (seq serial, name text, age integer)")
+            For Each Row In {New Object() {"Bob", 43}, New Object() {"Cy", 7}, New Object() {"Cy", 8}}
+                Execute(cn, "INSERT INTO " & Tablename & " (name, age) VALUES (?, ?)", Row)
             Next
         End Using
         Try
@@ -148,11 +138,11 @@ Public Class AddDataTests
                     frm.tabMain.SelectedTab = CType(frm.tabMain.Tabs(Ix), SuperTabItem)
                     Dim Prompt As AddDataPrompt = ClickOpening(Of AddDataPrompt)(frm.biAddData_Common)
                     Try
-                        Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT id, name FROM " & Tablename & " ORDER BY seq"}
+                        Prompt.DbConnectionControl1.Connection = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT name, age FROM " & Tablename & " ORDER BY seq"}
                         Prompt.chkCheckForDuplicates.Checked = True
                         Click(Prompt.cboSourcePK.Controls.OfType(Of Button)().Single())
-                        Assert.Equal("id", Prompt.cboSourcePK.Text)
-                        Assert.Equal("Id", Prompt.cboGridPK.SelectedItem.Text)
+                        Assert.Equal("name", Prompt.cboSourcePK.Text)
+                        Assert.Equal("Name", Prompt.cboGridPK.SelectedItem.Text)
                         ' Only the second sheet also checks the rows it imports.
                         Prompt.chkCheckForDuplicatesNew.Checked = (Ix = 1)
                         Click(Prompt.btnOk)
@@ -162,10 +152,10 @@ Public Class AddDataTests
                     End Try
                 Next
 
-                Assert.Equal({"1", "2", "3", "3"}, Column(GridOf(frm, 0), 1))
-                Assert.Equal({"Ann", "Robert", "Cy", "Cyrus"}, Column(GridOf(frm, 0), 2))
-                Assert.Equal({"1", "2", "3"}, Column(GridOf(frm, 1), 1))
-                Assert.Equal({"Ann", "Robert", "Cyrus"}, Column(GridOf(frm, 1), 2))
+                Assert.Equal({"Ann", "Bob", "Cy", "Cy"}, Column(GridOf(frm, 0), 1))
+                Assert.Equal({"31", "43", "7", "8"}, Column(GridOf(frm, 0), 2))
+                Assert.Equal({"Ann", "Bob", "Cy"}, Column(GridOf(frm, 1), 1))
+                Assert.Equal({"31", "43", "8"}, Column(GridOf(frm, 1), 2))
             End Using
         Finally
             File.Delete(Filename)
@@ -176,7 +166,7 @@ Public Class AddDataTests
     ''' <summary>Without a source, or with the key check on but no source key, Import &amp; Close says so and stays open.</summary>
     <Fact>
     Public Sub ImportAndClose_StaysOpen_WhenSourceOrSourceKeyIsMissing()
-        Dim Filename As String = WriteXmlFile("AddData", People("People"), Extra())
+        Dim Filename As String = WriteXmlFile("AddData", People("People", {"Ann", 31}, {"Bob", 42}), Extra())
         Try
             Using frm As New DataManager
                 OpenXmlProject(frm, Filename)

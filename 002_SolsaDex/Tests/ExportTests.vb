@@ -1,4 +1,5 @@
 Imports System.IO
+Imports NPOI.SS.UserModel
 Imports SolsaDex
 Imports Xunit
 
@@ -8,30 +9,17 @@ Imports Xunit
 ''' </summary>
 Public Class ExportTests
 
-    ''' <summary>Sheet1 of a new project holding Name/Age for Ann and Bob, as an import leaves it.</summary>
-    Private Shared Function LoadedGrid(ByVal frm As DataManager) As DataGrid
-        Dim tbl As New DataTable("People")
-        tbl.Columns.Add("Name", GetType(String))
-        tbl.Columns.Add("Age", GetType(Integer))
-        tbl.Rows.Add("Ann", 31)
-        tbl.Rows.Add("Bob", 42)
-        Dim grd As DataGrid = SelectedGrid(frm)
-        grd.ReloadFromSource(tbl)
-        Return grd
-    End Function
-
+    ''' <summary>The cells of the first worksheet (named Sheet1) as text, read back through NPOI.</summary>
     Private Shared Function ReadCells(ByVal Filename As String) As String(,)
-        Using eng As New Syncfusion.XlsIO.ExcelEngine
-            Dim wb As Syncfusion.XlsIO.IWorkbook = eng.Excel.Workbooks.Open(Filename, Syncfusion.XlsIO.ExcelVersion.Excel2010)
-            Dim sht As Syncfusion.XlsIO.IWorksheet = wb.Worksheets(0)
-            Assert.Equal("Sheet1", sht.Name)
-            Dim Cells(2, 1) As String
-            For r As Integer = 0 To 2
+        Using wb As IWorkbook = WorkbookFactory.Create(Filename)
+            Dim sht As ISheet = wb.GetSheetAt(0)
+            Assert.Equal("Sheet1", sht.SheetName)
+            Dim Cells(3, 1) As String
+            For r As Integer = 0 To 3
                 For c As Integer = 0 To 1
-                    Cells(r, c) = sht.Range(r + 1, c + 1).Text
+                    Cells(r, c) = New DataFormatter().FormatCellValue(sht.GetRow(r).GetCell(c))
                 Next
             Next
-            wb.Close()
             Return Cells
         End Using
     End Function
@@ -51,7 +39,7 @@ Public Class ExportTests
                 Assert.True(dlg.IsDisposed)
                 ' .xlsx is a zip package.
                 Assert.Equal(New Byte() {&H50, &H4B}, File.ReadAllBytes(Xlsx).Take(2).ToArray)
-                Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}}, ReadCells(Xlsx))
+                Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}, {"Cleo", "27"}}, ReadCells(Xlsx))
 
                 dlg = ClickOpening(Of ExportData)(frm.biExportSheet)
                 dlg.txtFilenameXls.Text = Xlsx
@@ -61,7 +49,7 @@ Public Class ExportTests
                 Assert.False(dlg.IsDisposed)
                 ' .xls is an OLE2 compound file.
                 Assert.Equal(New Byte() {&HD0, &HCF, &H11, &HE0}, File.ReadAllBytes(Xls).Take(4).ToArray)
-                Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}}, ReadCells(Xls))
+                Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}, {"Cleo", "27"}}, ReadCells(Xls))
                 dlg.Close()
             End Using
         Finally
@@ -87,7 +75,7 @@ Public Class ExportTests
             ds.ReadXml(Filename)
             Dim tbl As DataTable = ds.Tables("Sheet1")
             Assert.Equal({"Name", "Age"}, tbl.Columns.Cast(Of DataColumn).Select(Function(dc) dc.ColumnName))
-            Assert.Equal({"Ann", "31", "Bob", "42"}, tbl.Rows.Cast(Of DataRow).SelectMany(Function(dr) dr.ItemArray.Select(Function(v) v.ToString)))
+            Assert.Equal({"Ann", "31", "Bob", "42", "Cleo", "27"}, tbl.Rows.Cast(Of DataRow).SelectMany(Function(dr) dr.ItemArray.Select(Function(v) v.ToString)))
         Finally
             File.Delete(Filename)
         End Try
@@ -97,11 +85,11 @@ Public Class ExportTests
     Public Sub Text_EachColumnDividerPresetWritesItsLines()
         Dim Filename As String = TempName("Export", ".csv")
         Dim Expected As String()() = {
-            New String() {"Name,Age", "Ann,31", ",42"},
-            New String() {"""Name"",""Age""", """Ann"",""31""", """"",""42"""},
-            New String() {"Name" & vbTab & "Age", "Ann" & vbTab & "31", vbTab & "42"},
-            New String() {"Name;Age", "Ann;31", ";42"},
-            New String() {"Name|Age", "Ann|31", "|42"}}
+            New String() {"Name,Age", "Ann,31", ",42", "Cleo,27"},
+            New String() {"""Name"",""Age""", """Ann"",""31""", """"",""42""", """Cleo"",""27"""},
+            New String() {"Name" & vbTab & "Age", "Ann" & vbTab & "31", vbTab & "42", "Cleo" & vbTab & "27"},
+            New String() {"Name;Age", "Ann;31", ";42", "Cleo;27"},
+            New String() {"Name|Age", "Ann|31", "|42", "Cleo|27"}}
         Try
             Using frm As New DataManager
                 ' Bob's name is null: his line still starts with the divider.

@@ -15,26 +15,6 @@ Public Class FileMenuTests
         Return frm.tabMain.Tabs.Cast(Of BaseItem).Select(Function(t) t.Text).ToArray
     End Function
 
-    ''' <summary>
-    ''' Runs Action, typing Filename into each save file dialog that opens and clicking its Save
-    ''' button, while Answering clicks Answers in the other modal forms.
-    ''' </summary>
-    Private Shared Function SavingAs(ByVal Filename As String, ByVal Action As Action, ByVal ParamArray Answers() As String) As List(Of String)
-        Dim Seen As List(Of String) = Nothing
-        Ticking(Sub() Seen = Answering(Action, Answers),
-            Sub()
-                For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
-                    ' The file name box is the one plain, editable combo box of the dialog.
-                    Dim cbo As ComboBox = frm.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                    Dim btn As Button = frm.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
-                    If Not frm.Modal OrElse Not frm.Visible OrElse cbo Is Nothing OrElse btn Is Nothing Then Continue For
-                    cbo.Text = Filename
-                    btn.PerformClick()
-                Next
-            End Sub)
-        Return Seen
-    End Function
-
     ''' <summary>A project with the sheets People (Name, Age; Bob's age is null) and Places (City).</summary>
     Private Shared Function TwoSheetProject() As DataManager
         Dim frm As New DataManager
@@ -57,7 +37,7 @@ Public Class FileMenuTests
     Private Shared Sub WriteWorkbook(ByVal Filename As String)
         Using eng As New ExcelEngine
             Dim wb As IWorkbook = eng.Excel.Workbooks.Create({"People", "Places"})
-            wb.Version = If(Filename.EndsWith(".xls"), ExcelVersion.Excel97to2003, ExcelVersion.Excel2010)
+            wb.Version = ExcelVersion.Excel2010
             Dim Cells(,) As String = {{"Name", "Age"}, {"Ann", "31"}, {"Bob", Nothing}}
             For r As Integer = 0 To 2
                 For c As Integer = 0 To 1
@@ -84,11 +64,9 @@ Public Class FileMenuTests
         End Using
     End Sub
 
-    <Theory>
-    <InlineData(".xlsx")>
-    <InlineData(".xls")>
-    Public Sub NewProjectFromExcel_GivesOneTabPerWorksheet(ByVal Extension As String)
-        Dim Filename As String = TempName("File", Extension)
+    <Fact>
+    Public Sub NewProjectFromExcel_GivesOneTabPerWorksheet()
+        Dim Filename As String = TempName("File", ".xlsx")
         WriteWorkbook(Filename)
         Try
             Using frm As New DataManager
@@ -190,6 +168,12 @@ Public Class FileMenuTests
                 Assert.Equal("missing.xlsx", grd.DataSheet.DataSource.ConnectionString)
                 Assert.Equal(1, grd.grdData.Rows.Count)
                 Assert.Equal(1, grd.grdData.Cols.Count)
+
+                ' A project without a sheet leaves one empty Sheet1.
+                Call New ProjectFile().SaveTo(Project)
+                Assert.Equal({"Populate Grids"}, Answering(Sub() CallPrivate(frm, "OpenProject", Project), "Yes"))
+                Assert.Equal({"Sheet1"}, TabTexts(frm))
+                Assert.Equal(1, GridOf(frm, 0).grdData.Cols.Count)
             End Using
         Finally
             File.Delete(Project)

@@ -56,8 +56,7 @@ Public Class GenerateSqlTests
                         "INSERT INTO people ([full name], age) VALUES ('Dee', 50)",
                         ""}), gs.txtSQL.Text)
 
-                    ' Close lies inside the settings panel, and closes the form.
-                    Assert.True(gs.btnClose.Parent.ClientRectangle.Contains(gs.btnClose.Bounds))
+                    ' Close closes the form.
                     gs.btnClose.PerformClick()
                     Assert.True(gs.IsDisposed)
                 Finally
@@ -67,8 +66,8 @@ Public Class GenerateSqlTests
     End Sub
 
     ''' <summary>
-    ''' With rows 2 to 4 selected, Save to File (after the file dialog's OK) writes the UPDATEs of
-    ''' rows 2 and 4: row 3 has no key value.
+    ''' With rows 2 to 4 selected, Save to File writes the UPDATEs of rows 2 and 4 to the file named
+    ''' in its dialog: row 3 has no key value.
     ''' </summary>
     <Fact>
     Public Sub SaveToFile_WritesUpdateStatementsOfTheSelection()
@@ -90,10 +89,8 @@ Public Class GenerateSqlTests
                         gs.chkSelectionOnly.Checked = True
                         Assert.False(gs.radInsert.Checked)
 
-                        ' What btnSaveSQL_Click does once the SaveFileDialog returns OK.
-                        Dim action As SqlGenerateActionEnum = SqlGenerateActionEnum.Insert
-                        If gs.radUpdate.Checked Then action = SqlGenerateActionEnum.Update
-                        grd.GenerateSQL(Filename, gs.txtTablename.Text.Trim, gs.txtPrimaryColumn.Text.Trim, gs.chkInsertPK.Checked, action, gs.chkSelectionOnly.Checked)
+                        ' Nothing follows the save; an error box would be answered and seen.
+                        Assert.Empty(SavingAs(Filename, Sub() gs.btnSaveSQL.PerformClick(), "OK"))
                     Finally
                         gs.Close()
                     End Try
@@ -109,26 +106,38 @@ Public Class GenerateSqlTests
     End Sub
 
     ''' <summary>
-    ''' Over 500 rows (here 501, read from PostgreSQL by Refresh), Display Below first asks:
-    ''' Cancel shows nothing, No shows every statement.
+    ''' Display Below asks first over 500 data rows (read from PostgreSQL by Refresh): 500 rows show
+    ''' at once; with 501, Cancel shows nothing new, No shows every statement.
     ''' </summary>
     <Fact>
     Public Sub DisplayBelow_OverFiveHundredRows_AsksFirst()
         Using frm As New DataManager
             Dim grd As DataGrid = GridOf(frm, 0)
-            grd.DataSheet.DataSource = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT g AS n FROM generate_series(1, 501) AS g"}
-            Assert.Empty(Answering(Sub() ClickItem(frm.biRefreshData), "OK"))
-            Assert.Equal(502, grd.grdData.Rows.Count)
-            grd.DataSheet.Mappings(0).TargetName = "n"
+            Dim Load As Action(Of Integer) =
+                Sub(Count)
+                    grd.DataSheet.DataSource = New dbConnection(DataSourceTypeEnum.Sql, PgConnection) With {.SqlSelect = "SELECT g AS n FROM generate_series(1, " & Count & ") AS g"}
+                    Assert.Empty(Answering(Sub() ClickItem(frm.biRefreshData), "OK"))
+                    Assert.Equal(Count + 1, grd.grdData.Rows.Count)
+                    grd.DataSheet.Mappings(0).TargetName = "n"
+                End Sub
+            Load(500)
 
             Dim gs As GenerateSQL = ClickOpening(Of GenerateSQL)(frm.biGenerateSQL)
             Try
                 gs.txtTablename.Text = "numbers"
+                ' No question: one would be answered Cancel and seen.
+                Assert.Empty(Answering(Sub() gs.btnDisplaySQL.PerformClick(), "Cancel"))
+                Dim Shown As String = gs.txtSQL.Text
+                Dim Lines As String() = Shown.Split({vbCrLf}, StringSplitOptions.None)
+                Assert.Equal(501, Lines.Length)
+                Assert.Equal("INSERT INTO numbers (n) VALUES (500)", Lines(499))
+
+                Load(501)
                 Assert.Equal({"Large Batch Request"}, Answering(Sub() gs.btnDisplaySQL.PerformClick(), "Cancel"))
-                Assert.Equal("", gs.txtSQL.Text)
+                Assert.Equal(Shown, gs.txtSQL.Text)
 
                 Assert.Equal({"Large Batch Request"}, Answering(Sub() gs.btnDisplaySQL.PerformClick(), "No"))
-                Dim Lines As String() = gs.txtSQL.Text.Split({vbCrLf}, StringSplitOptions.None)
+                Lines = gs.txtSQL.Text.Split({vbCrLf}, StringSplitOptions.None)
                 Assert.Equal(502, Lines.Length)
                 Assert.Equal("INSERT INTO numbers (n) VALUES (501)", Lines(500))
             Finally

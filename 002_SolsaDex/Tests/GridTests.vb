@@ -9,20 +9,6 @@ Imports Xunit
 ''' </summary>
 Public Class GridTests
 
-    ''' <summary>The shown window's Sheet1, filled with Name/Age for Ann, Bob and Cleo as an import leaves it.</summary>
-    Private Shared Function LoadedGrid(ByVal frm As DataManager) As DataGrid
-        Dim tbl As New DataTable("People")
-        tbl.Columns.Add("Name", GetType(String))
-        tbl.Columns.Add("Age", GetType(Integer))
-        tbl.Rows.Add("Ann", 31)
-        tbl.Rows.Add("Bob", 42)
-        tbl.Rows.Add("Cleo", 27)
-        frm.Show()
-        Dim grd As DataGrid = SelectedGrid(frm)
-        grd.ReloadFromSource(tbl)
-        Return grd
-    End Function
-
     ''' <summary>The cells the user sees and types in: view cell (c, r) is grid cell (r + 1, c + 1).</summary>
     Private Shared Function View(ByVal grd As DataGrid) As DataGridView
         Return grd.grdData.Controls.OfType(Of DataGridView).Single
@@ -48,6 +34,7 @@ Public Class GridTests
     <Fact>
     Public Sub EditAndCtrl0_SetTheCellAndTheValueTheExportsWrite()
         Using frm As New DataManager
+            frm.Show()
             Dim grd As DataGrid = LoadedGrid(frm)
             Dim vw As DataGridView = View(grd)
 
@@ -71,6 +58,7 @@ Public Class GridTests
     <Fact>
     Public Sub DeleteRowColumnAndDelKey_RemoveThemAndTheLabelsFollow()
         Using frm As New DataManager
+            frm.Show()
             Dim grd As DataGrid = LoadedGrid(frm)
             Dim vw As DataGridView = View(grd)
             Assert.Equal({"1", "[Name]", "3 Rows, 2 Columns"}, Status(grd))

@@ -14,17 +14,6 @@ Public Class SheetTests
 
 #Region " Helpers "
 
-    ''' <summary>A table Name (String), Age (Integer) with the given rows; Nothing gives a null age.</summary>
-    Private Shared Function People(ByVal TableName As String, ByVal ParamArray Rows()() As Object) As DataTable
-        Dim t As New DataTable(TableName)
-        t.Columns.Add("Name", GetType(String))
-        t.Columns.Add("Age", GetType(Integer))
-        For Each r As Object() In Rows
-            t.Rows.Add(r(0), If(r(1), DBNull.Value))
-        Next
-        Return t
-    End Function
-
     ''' <summary>
     ''' Runs Action while a timer answers the connection builder the way a user does: it picks the
     ''' source type of Conn, types its connection string and select and clicks OK (Cancel when Conn

@@ -50,6 +50,27 @@ Friend Module TestData
         End Using
     End Sub
 
+    ''' <summary>A table Name (String), Age (Integer) with the given rows; Nothing gives a null age.</summary>
+    Public Function People(ByVal TableName As String, ByVal ParamArray Rows()() As Object) As DataTable
+        Dim t As New DataTable(TableName)
+        t.Columns.Add("Name", GetType(String))
+        t.Columns.Add("Age", GetType(Integer))
+        For Each r As Object() In Rows
+            t.Rows.Add(r(0), If(r(1), DBNull.Value))
+        Next
+        Return t
+    End Function
+
+    ''' <summary>
+    ''' The selected sheet, filled with People Ann 31, Bob 42 and Cleo 27 as an import leaves it
+    ''' (cursor on row 1, column 1); returns its grid.
+    ''' </summary>
+    Public Function LoadedGrid(ByVal frm As DataManager) As DataGrid
+        Dim grd As DataGrid = SelectedGrid(frm)
+        grd.ReloadFromSource(People("People", {"Ann", 31}, {"Bob", 42}, {"Cleo", 27}))
+        Return grd
+    End Function
+
     ''' <summary>The grid of the sheet on the tab.</summary>
     Public Function GridOn(ByVal Tab As SuperTabItem) As DataGrid
         Return Assert.IsType(Of DataGrid)(Tab.AttachedControl.Controls(0))

@@ -2,8 +2,9 @@ Imports System.Reflection
 
 ''' <summary>
 ''' What a user does in a test: clicks a ribbon or menu item, answers the message boxes and
-''' other modal forms the program opens by clicking their buttons, and closes forms. Where a
-''' test cannot click (the open file dialogs), it calls the main window's method behind the click.
+''' other modal forms the program opens by clicking their buttons (typing the file name into a
+''' save file dialog), and closes forms. Where a test cannot click (the open file dialogs), it
+''' calls the main window's method behind the click.
 ''' </summary>
 Friend Module UserActions
 
@@ -48,6 +49,26 @@ Friend Module UserActions
             Action()
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Runs Action, typing Filename into each save file dialog that opens and clicking its Save
+    ''' button, while Answering clicks Answers in the other modal forms.
+    ''' </summary>
+    Public Function SavingAs(ByVal Filename As String, ByVal Action As Action, ByVal ParamArray Answers() As String) As List(Of String)
+        Dim Seen As List(Of String) = Nothing
+        Ticking(Sub() Seen = Answering(Action, Answers),
+            Sub()
+                For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                    ' The file name box is the one plain, editable combo box of the dialog.
+                    Dim cbo As ComboBox = frm.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                    Dim btn As Button = frm.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
+                    If Not frm.Modal OrElse Not frm.Visible OrElse cbo Is Nothing OrElse btn Is Nothing Then Continue For
+                    cbo.Text = Filename
+                    btn.PerformClick()
+                Next
+            End Sub)
+        Return Seen
+    End Function
 
     ''' <summary>Clicks the item and returns the one open form of type T it showed.</summary>
     Public Function ClickOpening(Of T As Form)(ByVal Item As DevComponents.DotNetBar.BaseItem) As T
