@@ -16,14 +16,21 @@ Public Class GridTests
 
     ''' <summary>
     ''' A key pressed in the grid, the way the message loop passes it: first as a command key,
-    ''' then, if no command took it, as the view's KeyDown.
+    ''' then, if no command took it, as the view's KeyDown; a digit's character and the key's
+    ''' release follow as the view's key messages.
     ''' </summary>
     Private Shared Sub Press(ByVal grd As DataGrid, ByVal Key As Keys)
         Dim vw As DataGridView = View(grd)
-        Dim Args As Object() = {Message.Create(vw.Handle, &H100, New IntPtr(Key And Keys.KeyCode), IntPtr.Zero), Key}
+        Dim Code As New IntPtr(Key And Keys.KeyCode)
+        Dim Args As Object() = {Message.Create(vw.Handle, &H100, Code, IntPtr.Zero), Key}
         If Not CBool(vw.GetType.GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vw, Args)) Then
             GetType(DataGridView).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vw, New Object() {New KeyEventArgs(Key)})
         End If
+        Dim KeyMessage As MethodInfo = GetType(DataGridView).GetMethod("ProcessKeyEventArgs", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If (Key And Keys.KeyCode) >= Keys.D0 AndAlso (Key And Keys.KeyCode) <= Keys.D9 Then
+            KeyMessage.Invoke(vw, New Object() {Message.Create(vw.Handle, &H102, Code, IntPtr.Zero)})
+        End If
+        KeyMessage.Invoke(vw, New Object() {Message.Create(vw.Handle, &H101, Code, IntPtr.Zero)})
     End Sub
 
     ''' <summary>What the status bar shows: row, column and counts.</summary>
@@ -66,10 +73,14 @@ Public Class GridTests
             vw.CurrentCell = vw(1, 1)
             Assert.Equal({"2", "[Age]", "3 Rows, 2 Columns"}, Status(grd))
 
+            ' A right-click opens the current cell for editing; its text goes nowhere else.
+            vw.BeginEdit(True)
             ClickItem(grd.biRowDelete)
             Assert.Equal({"Ann", "Cleo"}, {1, 2}.Select(Function(r) grd.grdData.GetDataDisplay(r, 1)))
+            Assert.Equal({"31", "27"}, {1, 2}.Select(Function(r) grd.grdData.GetDataDisplay(r, 2)))
             Assert.Equal("2 Rows, 2 Columns", grd.lblCounts.Text)
 
+            vw.BeginEdit(True)
             ClickItem(grd.biColDelete)
             Assert.Equal(2, grd.grdData.Cols.Count)
             Assert.Equal("Name", grd.grdData.Cols(1).Name)

@@ -16,8 +16,9 @@ Public Class SheetTests
 
     ''' <summary>
     ''' Runs Action while a timer answers the connection builder the way a user does: it picks the
-    ''' source type of Conn, types its connection string and select and clicks OK (Cancel when Conn
-    ''' is Nothing). Any other modal form (an error box) is answered with its first button. Returns
+    ''' source type of Conn, types its connection string, types its select or picks it from the
+    ''' file's list of worksheets or tables, and clicks OK (Cancel when Conn is Nothing or the list
+    ''' lacks it). Any other modal form (an error box) is answered with its first button. Returns
     ''' the caption of each form answered, in order.
     ''' </summary>
     Private Shared Function Building(ByVal Action As Action, ByVal Conn As dbConnection) As List(Of String)
@@ -33,12 +34,15 @@ Public Class SheetTests
                     If TypeOf frm Is dbConnectionBuilder AndAlso Conn IsNot Nothing Then
                         frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = Conn.DataSourceType
                         frm.Controls.OfType(Of TextBox).First(Function(t) Not t.Multiline).Text = Conn.ConnectionString
+                        Dim Picked As Boolean = True
                         If Conn.DataSourceType = DataSourceTypeEnum.Sql Then
                             frm.Controls.OfType(Of TextBox).First(Function(t) t.Multiline).Text = Conn.SqlSelect
                         Else
-                            frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Conn.SqlSelect
+                            Dim Names As ComboBox = frm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                            Names.SelectedIndex = Names.Items.IndexOf(Conn.SqlSelect)
+                            Picked = (Names.SelectedIndex >= 0)
                         End If
-                        Buttons.First(Function(b) b.Text = "OK").PerformClick()
+                        Buttons.First(Function(b) b.Text = If(Picked, "OK", "Cancel")).PerformClick()
                     ElseIf TypeOf frm Is dbConnectionBuilder Then
                         Buttons.First(Function(b) b.Text = "Cancel").PerformClick()
                     Else
