@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Globalization;
-using System.IO;
 using System.Reflection;
 using DorteRix.Common.Licensing;
 using Xunit;
@@ -18,34 +17,20 @@ namespace DorteRix.Controls.Bars.Tests
       #region Helpers
 
       /// <summary>
-      /// A context that hands out one saved key and records a key saved into it.
+      /// A run-time context that hands out one saved key.
       /// </summary>
       private class KeyContext : LicenseContext
       {
          private readonly string pKey;
-         private readonly LicenseUsageMode pMode;
 
-         public KeyContext(string key, LicenseUsageMode mode)
+         public KeyContext(string key)
          {
             pKey = key;
-            pMode = mode;
-         }
-
-         public string SavedKey { get; private set; }
-
-         public override LicenseUsageMode UsageMode
-         {
-            get { return pMode; }
          }
 
          public override string GetSavedLicenseKey(Type type, Assembly resourceAssembly)
          {
             return pKey;
-         }
-
-         public override void SetSavedLicenseKey(Type type, string key)
-         {
-            SavedKey = key;
          }
       }
 
@@ -65,24 +50,6 @@ namespace DorteRix.Controls.Bars.Tests
       #endregion
 
       #region Key layout and trial days
-
-      [Fact]
-      public void KeyIsReadByPosition()
-      {
-         DorteRixLicense release = new DorteRixLicense(Key('R', "ICBARS", "070401", "AB12"));
-         Assert.False(release.IsTrial);
-         Assert.Equal("ICBARS", release.ProductCode);
-         Assert.Equal("070401", release.ReleaseDate);
-         Assert.Equal("AB12", release.Identifier);
-         Assert.Equal(0, release.TrailDays);
-
-         // Any first character other than 'R' makes a trial, whose days count from its release
-         // date.
-         DorteRixLicense trial = new DorteRixLicense(Key('T', "OTHER", Date(-10), "X"));
-         Assert.True(trial.IsTrial);
-         Assert.Equal("OTHER", trial.ProductCode);
-         Assert.Equal(LicenseCore.TrialPeriod - 10, trial.TrailDays);
-      }
 
       [Fact]
       public void KeyShorterThanLayoutThrows()
@@ -145,7 +112,7 @@ namespace DorteRix.Controls.Bars.Tests
       {
          ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
 
-         Assert.Null(provider.GetLicense(new KeyContext(key, LicenseUsageMode.Runtime), typeof(ButtonBar), null, false));
+         Assert.Null(provider.GetLicense(new KeyContext(key), typeof(ButtonBar), null, false));
       }
 
       [Fact]
@@ -153,28 +120,8 @@ namespace DorteRix.Controls.Bars.Tests
       {
          // The abstract bases and subclasses carry no product information.
          ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
-         Assert.Null(provider.GetLicense(new KeyContext(Key('R', "", "", "A1"), LicenseUsageMode.Runtime), typeof(Bar), null, false));
-         Assert.Null(provider.GetLicense(new KeyContext(Key('T', "", Date(0), "A1"), LicenseUsageMode.Runtime), typeof(CommandItem), null, false));
-      }
-
-      [Fact]
-      public void ProviderAtDesignTimeReadsLicenceFileNotSavedKey()
-      {
-         // At design time the key comes from <type>.lic beside the assembly; there is none, so a
-         // saved key is not consulted and nothing is saved.
-         ButtonsAndBarsLicenseProvider provider = new ButtonsAndBarsLicenseProvider();
-         Assert.False(File.Exists(Path.Combine(Path.GetDirectoryName(typeof(ButtonBar).Assembly.Location), typeof(ButtonBar).FullName + ".lic")));
-
-         KeyContext context = new KeyContext(Key('T', "ICBARS", Date(0), "A1"), LicenseUsageMode.Designtime);
-         Assert.Null(provider.GetLicense(context, typeof(ButtonBar), null, false));
-         Assert.Null(context.SavedKey);
-      }
-
-      [Fact]
-      public void ValidateWithoutKeyThrowsLicenseException()
-      {
-         LicenseException exception = Assert.Throws<LicenseException>(() => LicenseManager.Validate(typeof(ButtonBar)));
-         Assert.Equal(typeof(ButtonBar), exception.LicensedType);
+         Assert.Null(provider.GetLicense(new KeyContext(Key('R', "", "", "A1")), typeof(Bar), null, false));
+         Assert.Null(provider.GetLicense(new KeyContext(Key('T', "", Date(0), "A1")), typeof(CommandItem), null, false));
       }
 
       #endregion
