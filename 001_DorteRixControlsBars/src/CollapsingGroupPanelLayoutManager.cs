@@ -241,7 +241,7 @@ namespace DorteRix.Controls.Bars {
         }
 
         public void LayoutCollapsingGroupPanel() {
-            // Do not calculate the footer and header trailing/leading lengths when collapsing in vertical direction
+            // Do not calculate the footer and header trailing/leading lengths when collapsing in horizontal direction
             int headerLeading = 0;
             int footerTrailing = 0;
 
@@ -375,8 +375,8 @@ namespace DorteRix.Controls.Bars {
             headerLeading = 0;
             footerTrailing = 0;
 
-            // Leading and trailing space are skipped only for a horizontally collapsed panel. The
-            // vertically collapsed case never reaches here from LayoutCollapsingGroupPanel.
+            // Leading and trailing space are skipped only for a horizontally collapsed panel, which
+            // LayoutCollapsingGroupPanel lays out as a rotated header without coming here.
             if (!pPanel.Collapsed || pPanel.CollapseDirection == CollapseDirection.Vertical) {
                 headerLeading = CalculateHeaderLeadingSpace();
                 footerTrailing = CalculateFooterTrailingSpace();
