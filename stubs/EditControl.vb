@@ -53,7 +53,6 @@ Namespace Syncfusion.Windows.Forms.Edit
         Implements ISupportInitialize
 
         Private ReadOnly pStatusBarSettings As New StatusBarSettings
-        Private pLanguage As Enums.KnownLanguages
 
         Public Property Configurator As Implementation.Config.Config
         Public Property CodeSnipptSize As Size
@@ -79,9 +78,8 @@ Namespace Syncfusion.Windows.Forms.Edit
             End Get
         End Property
 
-        ''' <summary>Sets the language for syntax colouring; the stand-in only keeps it.</summary>
+        ''' <summary>Sets the language for syntax colouring, which the stand-in does not draw.</summary>
         Public Sub ApplyConfiguration(language As Enums.KnownLanguages)
-            pLanguage = language
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit

@@ -300,14 +300,9 @@ End Namespace
 
 Namespace DevComponents.DotNetBar.Metro.ColorTables
 
-    ''' <summary>The two colours a Metro colour scheme is made from; only held.</summary>
+    ''' <summary>The two colours a Metro colour scheme is made from, which the stand-in does not draw.</summary>
     Public Class MetroColorGeneratorParameters
-        Private ReadOnly pCanvasColor As Color
-        Private ReadOnly pBaseColor As Color
-
         Public Sub New(canvasColor As Color, baseColor As Color)
-            pCanvasColor = canvasColor
-            pBaseColor = baseColor
         End Sub
     End Class
 

@@ -4,7 +4,7 @@ Namespace BrareNex.SharedControls
 
     ''' <summary>
     ''' A dialog's command button. ButtonType gives the caption, unless Text is set to something
-    ''' else than "". Unless AllowResize is set, the button keeps the standard 90 x 28 size.
+    ''' else than "". It starts at the standard 90 x 28 size.
     ''' </summary>
     Public Class DialogButton
         Inherits Button
@@ -63,17 +63,9 @@ Namespace BrareNex.SharedControls
             End Set
         End Property
 
-        ''' <summary>Lets the button take another size than the standard 90 x 28.</summary>
+        ''' <summary>Held only: the forms give each button its size.</summary>
         <DefaultValue(False)> _
         Public Property AllowResize As Boolean = False
-
-        Protected Overrides Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
-            If Not AllowResize Then
-                width = StdWidth
-                height = StdHeight
-            End If
-            MyBase.SetBoundsCore(x, y, width, height, specified)
-        End Sub
 
     End Class
 
