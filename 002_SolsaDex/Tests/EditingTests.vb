@@ -54,7 +54,8 @@ Public Class EditingTests
     <Fact>
     Public Sub ReplaceAndReplaceAll_ChangeTheCellsAndWhatTheSheetExports()
         Using frm As New DataManager
-            Dim grd As DataGrid = LoadedGrid(frm)
+            Dim grd As DataGrid = SelectedGrid(frm)
+            grd.ReloadFromSource(People("People", {"Ann", 31}, {"Bob", 42}, {"Cleo", Nothing}))
 
             ' Replace changes the next hit below the cursor only, ignoring case as the search does.
             Search(frm, frm.biReplace, "O", "Name", "0")
@@ -63,10 +64,17 @@ Public Class EditingTests
 
             ' Replace All changes every hit in every row.
             Search(frm, frm.biReplaceAll, "2", "", "3")
-            Assert.Equal({"31", "43", "37"}, {1, 2, 3}.Select(Function(r) grd.grdData.GetDataDisplay(r, 2)))
+            Assert.Equal({"31", "43"}, {1, 2}.Select(Function(r) grd.grdData.GetDataDisplay(r, 2)))
+            Assert.Equal({2, 2}, Cursor(grd))
 
-            ' The text export writes the cells' values, so it has the replacements too.
-            Assert.Equal({"Name,Age", "Ann,31", "B0b,43", "Cleo,37", ""}, grd.GenerateCsv(","))
+            ' With an empty search box neither changes a cell nor moves the cursor.
+            Search(frm, frm.biReplace, "", "", "XX")
+            Search(frm, frm.biReplaceAll, "", "", "XX")
+            Assert.Equal({2, 2}, Cursor(grd))
+
+            ' The text export writes the cells' values, so it has the replacements too, and the null
+            ' age stays empty.
+            Assert.Equal({"Name,Age", "Ann,31", "B0b,43", "Cleo,", ""}, grd.GenerateCsv(","))
         End Using
     End Sub
 

@@ -811,7 +811,8 @@ Public Class DataGrid
 
     ''' <summary>
     ''' Matches trimmed display text, ignoring case. It returns the last cell found, or Nothing when
-    ''' nothing matches, the grid has no data rows, or the column is missing.
+    ''' nothing matches, the grid has no data rows, the column is missing, or a replace has no
+    ''' search text (that changes no cell).
     ''' </summary>
     Public Function FindReplace(ByVal SearchText As String, ByVal ColumnName As String, Optional ByVal DoReplace As DoReplaceEnum = DoReplaceEnum.No, Optional ByVal ReplaceText As String = "", Optional ByVal FromBeginning As Boolean = False) As RowColEventArgs
         If ColumnName <> "" AndAlso Not grdData.Cols.Contains(ColumnName) Then
@@ -826,7 +827,7 @@ Public Class DataGrid
         FindInfo.ColumnName = ColumnName
         FindInfo.ReplaceWith = ReplaceText
 
-        If grdData.Rows.Count = 1 Then
+        If grdData.Rows.Count = 1 OrElse (DoReplace > 0 AndAlso SearchText = "") Then
             Return Nothing
         End If
 
