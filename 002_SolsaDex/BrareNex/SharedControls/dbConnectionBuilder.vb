@@ -67,17 +67,7 @@ Namespace BrareNex.SharedControls
             cboSelect.Visible = IsFile
             btnBrowse.Visible = IsFile
             txtConnection.Width = If(IsFile, btnBrowse.Left - 6, txtSelect.Right) - txtConnection.Left
-            Select Case SourceType
-                Case DataSourceTypeEnum.MSExcel
-                    lblConnection.Text = "Workbook"
-                    lblSelect.Text = "Worksheet"
-                Case DataSourceTypeEnum.DataTable
-                    lblConnection.Text = "XML File"
-                    lblSelect.Text = "Table"
-                Case Else
-                    lblConnection.Text = "Connection String"
-                    lblSelect.Text = "SQL Select"
-            End Select
+            dbConnectionControl.ShowCaptions(SourceType, lblConnection, lblSelect)
             ListSourceNames()
         End Sub
 

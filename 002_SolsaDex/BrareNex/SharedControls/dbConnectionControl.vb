@@ -34,7 +34,7 @@ Namespace BrareNex.SharedControls
             txtSelect.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
             AddHandler cboType.SelectedIndexChanged, AddressOf cboType_SelectedIndexChanged
             Size = New Size(440, 78)
-            ShowCaptions()
+            ShowCaptions(DataSourceType, lblConnection, lblSelect)
             LayoutFields()
         End Sub
 
@@ -62,8 +62,9 @@ Namespace BrareNex.SharedControls
             txtSelect.SetBounds(mControlLeft, 2 * RowHeight, w, Math.Max(ClientSize.Height - 2 * RowHeight, 20))
         End Sub
 
-        Private Sub ShowCaptions()
-            Select Case DataSourceType
+        ''' <summary>Sets the two captions that suit the source type; the builder shows the same ones.</summary>
+        Friend Shared Sub ShowCaptions(ByVal SourceType As DataSourceTypeEnum, ByVal lblConnection As Label, ByVal lblSelect As Label)
+            Select Case SourceType
                 Case DataSourceTypeEnum.MSExcel
                     lblConnection.Text = "Workbook"
                     lblSelect.Text = "Worksheet"
@@ -77,7 +78,7 @@ Namespace BrareNex.SharedControls
         End Sub
 
         Private Sub cboType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-            ShowCaptions()
+            ShowCaptions(DataSourceType, lblConnection, lblSelect)
         End Sub
 
         ''' <summary>
