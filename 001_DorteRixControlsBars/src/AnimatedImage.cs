@@ -51,6 +51,7 @@ namespace DorteRix.Controls.Bars
           set
           {
               pImage = value;
+              pFrameIndex = 0;
               InitialiseAnimation();
           }
       }
