@@ -147,6 +147,9 @@ namespace DorteRix.Controls.Bars {
 		protected override void OnClearComplete() {
 			base.OnClearComplete();
 			RaiseChangedEvent(BarItemCollectionChangedEventArgs.TypeOfChange.Cleared,"");
+			// No item remains, so nothing can stay selected.
+			if(pBar.SelectedItem!=null)
+				pBar.SelectedItem=null;
 		}
 
 		// Subscribes to an item that can notify its properties changes.
