@@ -456,6 +456,7 @@ namespace DorteRix.Controls.Bars
             set
             {
                 base.BackColor = value;
+                this.ButtonColorsChanged();
                 // Goes through the private handler list, because the event below hides
                 // Control.BackColorChanged; handlers on the base event are not called from this
                 // setter.
