@@ -295,8 +295,8 @@ namespace DorteRix.Controls.Bars
             GraphicsPath path = null;
 
             // For each position: a button with a sub-button rounds only its outer corner, the
-            // sub-button rounds the other end, and a lone button rounds both. Unknown matches no
-            // case and leaves path null.
+            // sub-button rounds the other end, and a lone button rounds both. Unknown is drawn
+            // as Left.
             switch (pButtonBar.ButtonBarPosition)
             {
                 case ButtonBarPosition.Top:
@@ -330,6 +330,7 @@ namespace DorteRix.Controls.Bars
                     }
 
                     break;
+                case ButtonBarPosition.Unknown:
                 case ButtonBarPosition.Left:
                     if (hasSubButton)
                     {
@@ -360,7 +361,7 @@ namespace DorteRix.Controls.Bars
                     break;
             }
 
-            // DrawPath fails on the null path left for an Unknown position.
+            // Every position, Unknown included, sets a path before DrawPath.
             graphics.DrawPath(borderPen, path);
             return borderRectangle;
         }
@@ -419,6 +420,7 @@ namespace DorteRix.Controls.Bars
                         path = DrawingUtilities.RoundedRectangle(true, backgroundRectangle, 0, 0, (ROUNDING - 1), (ROUNDING - 1));
                     }
                     break;
+                case ButtonBarPosition.Unknown:
                 case ButtonBarPosition.Left:
                     if (hasSubButton)
                     {
@@ -449,7 +451,7 @@ namespace DorteRix.Controls.Bars
                     break;
             }
 
-            // A null path from an Unknown position makes FillPath fail.
+            // An Unknown position is filled as Left, so FillPath always gets a path.
             graphics.FillPath(backgroundBrush, path);
         }
 
