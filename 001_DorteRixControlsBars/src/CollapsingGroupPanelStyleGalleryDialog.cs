@@ -604,28 +604,34 @@ namespace DorteRix.Controls.Bars {
                 string entry = entries[i];
                 entryParts = entry.Split('=');
                 // The length test keeps Substring from throwing on shorter keys. Together with the
-                // comparison it amounts to an exact, case-sensitive match on one of the nine brush
+                // comparison it amounts to a case-sensitive prefix match on one of the nine brush
                 // or pen property names. Once a key matches, enableUndo stays false for that entry
                 // and for every later entry in this call, because nothing sets it back to true.
-                if (entryParts[0].Length == 11 && entryParts[0].Substring(0, 11) == "HeaderBrush") {
+                if (entryParts[0].Length >= 11 && entryParts[0].Substring(0, 11) == "HeaderBrush") {
                     enableUndo = false;
                 }
-                else if (entryParts[0].Length == 9 && entryParts[0].Substring(0, 9) == "BodyBrush") {
+                else if (entryParts[0].Length >= 15 && entryParts[0].Substring(0, 15) == "HeaderLineBrush") {
                     enableUndo = false;
                 }
-                else if (entryParts[0].Length == 11 && entryParts[0].Substring(0, 11) == "FooterBrush") {
+                else if (entryParts[0].Length >= 9 && entryParts[0].Substring(0, 9) == "BodyBrush") {
                     enableUndo = false;
                 }
-                else if (entryParts[0].Length == 9 && entryParts[0].Substring(0, 9) == "BorderPen") {
+                else if (entryParts[0].Length >= 15 && entryParts[0].Substring(0, 15) == "FooterLineBrush") {
                     enableUndo = false;
                 }
-                else if (entryParts[0].Length == 15 && entryParts[0].Substring(0, 15) == "HeaderBorderPen") {
+                else if (entryParts[0].Length >= 11 && entryParts[0].Substring(0, 11) == "FooterBrush") {
                     enableUndo = false;
                 }
-                else if (entryParts[0].Length == 13 && entryParts[0].Substring(0, 13) == "BodyBorderPen") {
+                else if (entryParts[0].Length >= 9 && entryParts[0].Substring(0, 9) == "BorderPen") {
                     enableUndo = false;
                 }
-                else if (entryParts[0].Length == 15 && entryParts[0].Substring(0, 15) == "FooterBorderPen") {
+                else if (entryParts[0].Length >= 15 && entryParts[0].Substring(0, 15) == "HeaderBorderPen") {
+                    enableUndo = false;
+                }
+                else if (entryParts[0].Length >= 13 && entryParts[0].Substring(0, 13) == "BodyBorderPen") {
+                    enableUndo = false;
+                }
+                else if (entryParts[0].Length >= 15 && entryParts[0].Substring(0, 15) == "FooterBorderPen") {
                     enableUndo = false;
                 }
                 // With enableUndo true, the value text goes through the design-time setter on the
