@@ -330,7 +330,7 @@ namespace DorteRix.Common.DataConversion
                 MemoryStream ms = new MemoryStream();
                 img.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg);
 
-                nConvertedValue = ms.GetBuffer();
+                nConvertedValue = ms.ToArray();
                 success = true;
               }
               else if (nValue is string)
