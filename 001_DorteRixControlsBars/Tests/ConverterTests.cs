@@ -3,15 +3,18 @@ using System.Collections;
 using System.ComponentModel;
 using System.ComponentModel.Design.Serialization;
 using System.Drawing;
+using System.Drawing.Design;
 using System.Globalization;
 using System.Windows.Forms;
+using System.Windows.Forms.Design;
 using Xunit;
 
 namespace DorteRix.Controls.Bars.Tests
 {
    /// <summary>
    /// The designer type converters: brush and pen definitions written as constructor calls and
-   /// rebuilt from grid values, and the item image index and key shown as text.
+   /// rebuilt from grid values, the item image index and key shown as text, and the predefined
+   /// image drop-down.
    /// </summary>
    public class ConverterTests
    {
@@ -37,6 +40,17 @@ namespace DorteRix.Controls.Bars.Tests
          public bool OnComponentChanging() { return true; }
          public void OnComponentChanged() { }
          public object GetService(Type serviceType) { return null; }
+      }
+
+      /// <summary>
+      /// An editor service whose drop-down closes at once, as when the user dismisses it.
+      /// </summary>
+      private class DismissedDropDown : IServiceProvider, IWindowsFormsEditorService
+      {
+         public object GetService(Type serviceType) { return serviceType == typeof(IWindowsFormsEditorService) ? this : null; }
+         public void CloseDropDown() { }
+         public void DropDownControl(Control control) { }
+         public DialogResult ShowDialog(Form dialog) { return DialogResult.Cancel; }
       }
 
       private static object[] Values(BrushDefinition b)
@@ -194,6 +208,29 @@ namespace DorteRix.Controls.Bars.Tests
                Assert.Equal(new object[] { "" }, keys.ToArray());
             }
          }
+      }
+
+      #endregion
+
+      #region Predefined image editor
+
+      /// <summary>
+      /// The selector reports its missing image folders here, which does not touch the value.
+      /// </summary>
+      [Fact]
+      public void DismissedImageDropDownKeepsThePredefinedImage()
+      {
+         ImageSource source = new ImageSource();
+         source.Predefined = new Bitmap(1, 1);
+         object value = null;
+
+         ExceptionReports.CloseDuring(() =>
+         {
+            UITypeEditor editor = (UITypeEditor)TypeDescriptor.GetProperties(source)["Predefined"].GetEditor(typeof(UITypeEditor));
+            value = editor.EditValue(new Context(source, "Predefined"), new DismissedDropDown(), source.Predefined);
+         });
+
+         Assert.Same(source.Predefined, value);
       }
 
       #endregion

@@ -64,9 +64,13 @@ namespace DorteRix.Controls.Bars
             if (pControlService != null)
             {
                // DropDownControl blocks until the drop-down closes, so the image is read after the
-               // user picks or dismisses.
+               // user picks; a dismissed drop-down keeps the current value.
                pControlService.DropDownControl(pImageSelector);
-               value = pImageSelector.Image;
+               if (pControlService == null)
+               {
+                  value = pImageSelector.Image;
+               }
+               pControlService = null;
             }
          }
 
