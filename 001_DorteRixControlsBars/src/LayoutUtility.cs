@@ -26,11 +26,12 @@ namespace DorteRix.Controls.Bars
 		// Determines the pixel size of the specified text.
 		public static Size GetTextSize(Font font, string text, Control control)
 		{
-			// Needs a created window handle, and the Graphics is not disposed here.
+			// Needs a created window handle, and the Graphics is disposed after measuring.
 			Graphics graphics = Graphics.FromHwnd(control.Handle);
 			graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
 			SizeF sizeF = graphics.MeasureString(text, font,
 				new PointF(0, 0), StringFormat.GenericTypographic);
+			graphics.Dispose();
 			// The width is rounded up, so for example a measured 10.2 becomes 11.
 			int textWidth = (int)Math.Ceiling(sizeF.Width);
 
@@ -51,6 +52,7 @@ namespace DorteRix.Controls.Bars
 			Graphics graphics = Graphics.FromHwnd(control.Handle);
 			graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
 			SizeF sizeF = graphics.MeasureString(text, font, width, StringFormat.GenericTypographic);
+			graphics.Dispose();
 			int textWidth = (int)Math.Ceiling(sizeF.Width);
 
 			// On simple label controls in .Net there is an artifical pixel added on to text
