@@ -29,6 +29,7 @@ namespace DorteRix.Controls.Bars
             // Kept at drag start; Cancel does not restore it, so an abandoned drag leaves the last
             // live value on the side bar.
             pOldNumberOfStackButtons = pSideBar.RequiredNumberOfStackButtons;
+            pNewNumberOfStackButtons = pOldNumberOfStackButtons;
         }
 
         public void Update(Point mouseLocation)
