@@ -186,6 +186,10 @@ namespace DorteRix.Controls.Bars
 					if (sideBarOld!=null)
 					{
 						sideBarOld.Items.Remove(this);
+						if (InternalPanel!=null)
+						{
+							sideBarOld.Controls.Remove(InternalPanel);
+						}
 					}
 
 					base.Parent = value;
