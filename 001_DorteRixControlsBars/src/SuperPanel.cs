@@ -1272,6 +1272,8 @@ namespace DorteRix.Controls.Bars
                     nTextHeight = DisplayMetrics.PixelsFromFronSize(8.0);
                 }
 
+				nGraphics.Dispose();
+
 				//Get border width
 				int mBorderWidth = 0;
 				// The None case inside the switch cannot be reached because of this check. The
@@ -1815,6 +1817,12 @@ namespace DorteRix.Controls.Bars
 				}
 				if( disposing )
 				{
+					AnimateOff();
+					if (pAnimationTimer != null)
+					{
+						pAnimationTimer.Dispose();
+						pAnimationTimer = null;
+					}
 					if (components != null) 
 					{
 						components.Dispose();
@@ -1972,8 +1980,8 @@ namespace DorteRix.Controls.Bars
 						// The low 16 bits of LParam hold X and the bits above hold Y, both in
 						// screen coordinates. PointToClient converts them so they can be compared
 						// with the title cell, which is laid out in client coordinates.
-						int nX = (int)(nParam & 0xFFFFL);
-						int nY = (int)(nParam >> 16);
+						int nX = unchecked((short)(nParam & 0xFFFFL));
+						int nY = unchecked((short)((nParam >> 16) & 0xFFFFL));
 						Point p = PointToClient(new Point(nX, nY));
 						if (pTitleTextCell != null && pTitleTextCell.IsOnTextCell(p.X, p.Y))
 						{
