@@ -1642,6 +1642,7 @@ namespace DorteRix.Controls.Bars
 			// body lays out at full size and is slid by the content offset during animation.
 			pBodyBounds = new Rectangle(this.Padding.Left, this.Padding.Top + itemHeight, this.Width - this.Padding.Horizontal, this.ExpandedHeight - this.Padding.Vertical - itemHeight);
 			Size visualiserSize = this.CurrentVisualisers[1].PerformLayout(this.BodyBounds, g, this);
+			g.Dispose();
 			pVisualisersBounds.Add(this.CurrentVisualisers[1], new Rectangle(this.Padding.Left, this.Padding.Top + itemHeight, visualiserSize.Width, visualiserSize.Height));
 
 
