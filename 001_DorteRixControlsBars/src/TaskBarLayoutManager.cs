@@ -27,6 +27,7 @@ namespace DorteRix.Controls.Bars
 							taskBar.Width - taskBar.Padding.Horizontal,
 							taskBar.ExpandedHeight - taskBar.Padding.Vertical);
 			Size size = taskBar.CurrentVisualisers[0].PerformLayout(titleBounds, graphics, taskBar);
+			graphics.Dispose();
 
 			return size.Height;
 		}
