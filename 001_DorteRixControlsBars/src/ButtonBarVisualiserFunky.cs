@@ -476,6 +476,7 @@ namespace DorteRix.Controls.Bars
 							false, rectangle2, 0, 0, ROUNDING - 1, ROUNDING - 1);
 					}
 					break;
+				case ButtonBarPosition.Unknown:
 				case ButtonBarPosition.Left:
 					// We need to check three cases top is different
 					if (hasSubButton)
@@ -626,6 +627,7 @@ namespace DorteRix.Controls.Bars
 							true, rectangle, 0, 0, ROUNDING - 2, ROUNDING - 2);
 					}
 					break;
+				case ButtonBarPosition.Unknown:
 				case ButtonBarPosition.Left:
 					// We need to check three cases top is different
 					if (isSubButton)
