@@ -3,8 +3,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Drawing.Drawing2D;
 
-using Label = DorteRix.Controls.Bars.ColorManagement;
-
 namespace DorteRix.Controls.Bars
 {
     internal class ColorManagement

@@ -5,8 +5,6 @@ using System.Windows.Forms;
 using System.Drawing.Drawing2D;
 using DorteRix.Common.Licensing;
 
-using Label = DorteRix.Controls.Bars.TaskBarVisualiserPublisherBody;
-
 namespace DorteRix.Controls.Bars
 {
     /// <summary>

@@ -4,8 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Drawing.Drawing2D;
 
-using Label = DorteRix.Controls.Bars.TaskBarVisualiserPublisherBody;
-
 namespace DorteRix.Controls.Bars
 {
     /// <summary>
