@@ -184,15 +184,15 @@ Public Class DataGrid
                 Next
             End If
 
-            ' The grid grows by every source row up front and RowsToDeleteLater tracks the last
+            ' The grid grows by every source row up front and LastFilledRow tracks the last
             ' filled row, so the unfilled rows at the end always equal the source rows still to
             ' come. For example, with 10 data rows (Rows.Count 11) and 3 source rows of which one
             ' matches, the count goes to 14, the two new rows land in 11 and 12, and the matched
             ' row's spare row is removed, leaving 13.
-            Dim RowsToDeleteLater As Integer = grdData.Rows.Count - 1
+            Dim LastFilledRow As Integer = grdData.Rows.Count - 1
             grdData.Rows.Count += Tbl.Rows.Count
             For OldRow As Integer = 0 To Tbl.Rows.Count - 1
-                Dim NewRow As Integer = RowsToDeleteLater + 1 + OldRow
+                Dim NewRow As Integer = LastFilledRow + 1 + OldRow
                 If CheckPK Then
                     ' A null source key becomes "", which matches grid rows whose key text is
                     ' empty.
@@ -200,8 +200,8 @@ Public Class DataGrid
                     NewRow = pkValues.IndexOf(PKValue) + 1
 
                     If NewRow = 0 Then
-                        RowsToDeleteLater += 1
-                        NewRow = RowsToDeleteLater
+                        LastFilledRow += 1
+                        NewRow = LastFilledRow
                         ' The appended key's index + 1 equals the row just filled, so a later
                         ' source row with the same key overwrites that row instead of adding
                         ' another one. Without this flag, repeated source keys each become a
