@@ -95,8 +95,8 @@ Friend Class ExportData
     End Sub
 
     Private Sub btnBrowseXls_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseXls.Click
-        Dim OpenFileDialog As New SaveFileDialog
-        With OpenFileDialog
+        Dim sfd As New SaveFileDialog
+        With sfd
             .Title = "Export Worksheet to"
             .Filter = "Excel 2010 Workbooks|*.xlsx"
             ' The filter follows the chosen file version.
@@ -109,8 +109,8 @@ Friend Class ExportData
     End Sub
 
     Private Sub btnBrowseTxt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseTxt.Click
-        Dim OpenFileDialog As New SaveFileDialog
-        With OpenFileDialog
+        Dim sfd As New SaveFileDialog
+        With sfd
             .Title = "Export Worksheet to"
             .Filter = "All Files|*.csv;*.txt;*.prn|CSV Files|*.csv|Text Files|*.txt|PRN Files|*.prn"
             .FileName = txtFilenameTxt.Text
@@ -121,8 +121,8 @@ Friend Class ExportData
     End Sub
 
     Private Sub btnBrowseXML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseXML.Click
-        Dim OpenFileDialog As New SaveFileDialog
-        With OpenFileDialog
+        Dim sfd As New SaveFileDialog
+        With sfd
             .Title = "Export Worksheet to"
             .Filter = "XML Files|*.xml"
             .FileName = txtFilenameXML.Text
