@@ -14,18 +14,18 @@ Public Class ProjectFile
 
     Sub New()
         MyBase.New("SolsaDex_Project")
-        Clear()
+        CreateTables()
     End Sub
 
     Sub New(ByVal Filename As String)
         ' The tables exist before ReadXml, so rows read from the file fill the columns defined in
-        ' Clear.
+        ' CreateTables.
         Me.New
         '== If it exists, load it
         LoadFrom(Filename)
     End Sub
 
-    Sub Clear()
+    Sub CreateTables()
         '== Build the DataTables
         '-DataSheets
         With Tables.Add(nmDataSheets).Columns
@@ -61,11 +61,11 @@ Public Class ProjectFile
     ''' </summary>
     Sub Add(ByVal DataObj As DataSheet)
         Dim DS As DataTable = Me.Tables(nmDataSheets)
-        Dim X As DataTable = Me.Tables(nmMappings)
+        Dim Mpg As DataTable = Me.Tables(nmMappings)
         '-----------------
         '- Save the mapping details for this sheet so we can re-create it later if necessary
         With DataObj
-            ' The values must follow the column order set in Clear.
+            ' The values must follow the column order set in CreateTables.
             DS.Rows.Add(.SheetName, CShort(.DataSource.DataSourceType), .DataSource.ConnectionString _
                         , .DataSource.SqlSelect, .MergeDataset, .NullDisplayText, .LastExportedFilename _
                         , .SqlTableName, .SqlPrimaryKeyColumn, .SqlPrimaryKeyInsertable _
@@ -76,7 +76,7 @@ Public Class ProjectFile
         For C As Integer = 0 To DataObj.Mappings.Count - 1
             Dim M As ColumnMapping = DataObj.Mappings(C)
             '== Record the mapping details
-            X.Rows.Add(DataObj.SheetName, (C + 1), M.SourceName _
+            Mpg.Rows.Add(DataObj.SheetName, (C + 1), M.SourceName _
                         , M.SourceIndex, M.TargetName, M.UseQuotes, M.NullSQL)
         Next
 
