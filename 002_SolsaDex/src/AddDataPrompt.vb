@@ -104,7 +104,7 @@ Friend Class AddDataPrompt
             Me.Cursor = Cursors.WaitCursor
             Application.DoEvents()
 
-            Me.Sheet.AddData(Me.cnSource, CType(CType(Me.cboMergeOption.SelectedItem, ComboItem).ID, MissingSchemaAction), Me.chkCheckForDuplicates.Checked, Me.chkCheckForDuplicatesNew.Checked, If(Me.chkCheckForDuplicates.Checked, Me.cboGridPK.SelectedItem.Text, ""), Me.cboSourcePK.Text)
+            Me.Sheet.AddData(Me.cnSource, CType(Me.cboMergeOption.SelectedItem.ID, MissingSchemaAction), Me.chkCheckForDuplicates.Checked, Me.chkCheckForDuplicatesNew.Checked, If(Me.chkCheckForDuplicates.Checked, Me.cboGridPK.SelectedItem.Text, ""), Me.cboSourcePK.Text)
             Return True
         Catch ex As Exception
             Return False
