@@ -239,8 +239,8 @@ Public Class DataManager
     Private Sub OpenProject(Filename As String)
         Try
             'Ask whether or not they want to populate the grids from their source
-            Dim IsOK As MsgBoxResult = MsgBox("Would you like to populate the grids with data from the data sources?", MsgBoxStyle.Question + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.OkCancel, "Populate Grids")
-            If IsOK = MsgBoxResult.Cancel Then Exit Sub
+            Dim Answer As MsgBoxResult = MsgBox("Would you like to populate the grids with data from the data sources?", MsgBoxStyle.Question + MsgBoxStyle.YesNoCancel, "Populate Grids")
+            If Answer = MsgBoxResult.Cancel Then Exit Sub
 
             Dim pfRead As New ProjectFile(Filename)
             NewProject(False)
@@ -248,7 +248,7 @@ Public Class DataManager
             For Ix As Integer = 0 To arSources.Count - 1
                 ' Only the first sheet (Ix = 0) is selected, so the project opens on its first
                 ' tab.
-                NewTab(arSources(Ix), IsOK = MsgBoxResult.Yes, Ix = 0)
+                NewTab(arSources(Ix), Answer = MsgBoxResult.Yes, Ix = 0)
             Next
 
         Catch ex As Exception
