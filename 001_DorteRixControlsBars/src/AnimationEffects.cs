@@ -3,7 +3,7 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 
-#region DorteRix.Behaviors.Bars
+#region DorteRix.Controls.Bars
 namespace DorteRix.Controls.Bars
 {
    /// <summary>
@@ -20,17 +20,16 @@ namespace DorteRix.Controls.Bars
          Int32 B1 = end.B - start.B;
          // Fraction of the way through the transition; numberOfSteps of zero gives infinity or NaN
          // here, so callers must pass a positive count.
-         float ben = (float) step / (float) numberOfSteps;
-         return Color.FromArgb((Int32)(start.A + ben * A1), (Int32)(start.R + ben * R1), (Int32)(start.G + ben * G1), (Int32)(start.B + ben * B1));
+         float fraction = (float) step / (float) numberOfSteps;
+         return Color.FromArgb((Int32)(start.A + fraction * A1), (Int32)(start.R + fraction * R1), (Int32)(start.G + fraction * G1), (Int32)(start.B + fraction * B1));
       }
 
       public static Int32 GetTransitionOpacity(Int32 start, Int32 end, Int32 step, Int32 numberOfSteps)
       {
-         Int32 A1 = end - start;
+         Int32 delta = end - start;
          // Integer arithmetic: start 0, end 255, step 1 of 3 gives 255 * 1 / 3 = 85. Division by
          // zero throws when numberOfSteps is 0.
-         Int32 R1 = start + A1 * step / numberOfSteps;
-         return R1;
+         return start + delta * step / numberOfSteps;
       }
    }
 }

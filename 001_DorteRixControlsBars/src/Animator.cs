@@ -34,11 +34,11 @@ namespace DorteRix.Controls.Bars
             bool added = false;
             for (int i = 0; i < pAnimatedItems.Count; i++)
             {
-                GraphicsItemEffect bean = pAnimatedItems[i];
+                GraphicsItemEffect itemEffect = pAnimatedItems[i];
 
                 // An effect already in the list has its entry replaced, so each effect is stepped
                 // once per tick.
-                if (bean.ItemEffect == animationEffect.ItemEffect)
+                if (itemEffect.ItemEffect == animationEffect.ItemEffect)
                 {
                     pAnimatedItems[i] = animationEffect;
                     added = true;
@@ -82,12 +82,12 @@ namespace DorteRix.Controls.Bars
                 // Finished items are collected first and removed after the loop, because the list
                 // cannot change while it is enumerated.
                 List<GraphicsItemEffect> itemsToRemove = new List<GraphicsItemEffect>();
-                foreach (GraphicsItemEffect bean in pAnimatedItems)
+                foreach (GraphicsItemEffect itemEffect in pAnimatedItems)
                 {
-                    if (bean.ItemEffect.Step())
+                    if (itemEffect.ItemEffect.Step())
                     {
                         allFinished = false;
-                        Rectangle b = bean.Bounds;
+                        Rectangle b = itemEffect.Bounds;
                         // The area is inflated 1 pixel so antialiased edges just outside the
                         // bounds are repainted too.
                         b.Inflate(1, 1);
@@ -95,7 +95,7 @@ namespace DorteRix.Controls.Bars
                     }
                     else
                     {
-                        itemsToRemove.Add(bean);
+                        itemsToRemove.Add(itemEffect);
                     }
                 }
 

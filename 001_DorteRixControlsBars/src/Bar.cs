@@ -1449,8 +1449,7 @@ namespace DorteRix.Controls.Bars
 
         internal virtual List<Type> GetResetTypes()
         {
-            List<Type> resetTypes = new List<Type>();
-            return resetTypes;
+            return new List<Type>();
         }
 
         internal virtual void OnSaveConfiguration(ConfigurationInformation configuration)
@@ -2125,8 +2124,7 @@ namespace DorteRix.Controls.Bars
             bool enabled = graphicsItem.Item == null || graphicsItem.Item.Enabled;
             // An item counts as hot only while the bar has focus and the pointer is inside the
             // item's bounds.
-            bool hot = enabled && Focused && graphicsItem.Bounds.Contains(PointToClient(Cursor.Position));
-            return hot;
+            return enabled && Focused && graphicsItem.Bounds.Contains(PointToClient(Cursor.Position));
 
         }
 

@@ -111,9 +111,9 @@ namespace DorteRix.Controls.Bars
                 
                 // The collection is fetched again on each pass because DestroyComponent removes
                 // the item from it through OnComponentRemoving; an empty bar does no work.
-                while (GetItems((Control)pBar).Count > 0)
+                while (GetItems(pBar).Count > 0)
                 {
-                    designerHost.DestroyComponent(GetItems((Control)pBar)[0]);
+                    designerHost.DestroyComponent(GetItems(pBar)[0]);
                 }
             }
             finally
@@ -555,7 +555,7 @@ namespace DorteRix.Controls.Bars
 
                 if (item is SideBarItem)
                 {
-                    pBar.SelectedItem = (BarItem)barItem;
+                    pBar.SelectedItem = item;
                 }
             }
         }

@@ -127,7 +127,7 @@ namespace DorteRix.Controls.Bars {
 			// Check whether the selected item needs updating.
 			if(value==(object)pBar.SelectedItem) {
 				if(List.Count>0)
-					pBar.SelectedItem=(BarItem)this[0];
+					pBar.SelectedItem=this[0];
 				else
 					pBar.SelectedItem=null;
 			}

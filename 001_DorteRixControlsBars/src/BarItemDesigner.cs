@@ -57,11 +57,11 @@ namespace DorteRix.Controls.Bars
         /// </summary>
         private void OnComponentRename(object sender, ComponentRenameEventArgs e)
         {
-            TBarItem barButton = e.Component as TBarItem;
+            TBarItem barItem = e.Component as TBarItem;
 
-            if (barButton != null)
+            if (barItem != null)
             {
-                barButton.Name = e.NewName;
+                barItem.Name = e.NewName;
             }
         }
     }

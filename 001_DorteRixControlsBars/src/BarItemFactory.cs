@@ -198,7 +198,7 @@ namespace DorteRix.Controls.Bars
 		/// Same as the task bar path but also copies the name into MenuText, and always ends by
 		/// calling Initialise whatever the flags.
 		/// </summary>
-		private static void InitialiseButtonBarButton(bool attachParent, bool setPropeties, ButtonBar bar, ButtonBarButton newItem, int index)
+		private static void InitialiseButtonBarButton(bool attachParent, bool setProperties, ButtonBar bar, ButtonBarButton newItem, int index)
 		{
 			// attach item to bar
 			if (attachParent) {
@@ -208,7 +208,7 @@ namespace DorteRix.Controls.Bars
 			}
 			// setup item
 			PropertyUtilities.SetDesignTimePropertyValue(newItem, "Index", index);
-			if (setPropeties) {
+			if (setProperties) {
 				// Text is set to the name of the component. If the component is dropped onto the 
 				// designer then the name would be something awful like (HideableSideBarItem1) however
 				// it does not matter as run-time creation does not call this method.

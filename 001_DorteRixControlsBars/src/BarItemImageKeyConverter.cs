@@ -100,7 +100,7 @@ namespace DorteRix.Controls.Bars
                 }
                 else
                 {
-                    result = (string)valueString;
+                    result = valueString;
                 }
             }
                 

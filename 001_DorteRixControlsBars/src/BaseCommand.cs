@@ -1141,12 +1141,12 @@ namespace DorteRix.Controls.Bars
             Color backColor;
             Color subBackColor;
 
-            CommandItemState ignoreOldState;
-            CommandItemState ignoreNewState;
+            CommandItemState ignoredItemState;
+            CommandItemState ignoredSubItemState;
             
             foreColor = this.GetForeColor();
-            backColor = this.GetBackgroundColor(out ignoreOldState);
-            subBackColor = GetSubButtonBackgroundColor(out ignoreNewState);
+            backColor = this.GetBackgroundColor(out ignoredItemState);
+            subBackColor = GetSubButtonBackgroundColor(out ignoredSubItemState);
             
             this.SetupColorEffect(this.pItemForeEffect, false, false, foreColor);
             this.SetupColorEffect(this.pItemBackEffect, false, false, backColor);

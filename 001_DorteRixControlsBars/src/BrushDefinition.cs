@@ -414,9 +414,7 @@ namespace DorteRix.Controls.Bars
 
 			// Turns a fixed 8-pixel edge into a fraction of the gradient length. For example, a
 			// height of 32 gives 8/32 = 0.25, and a height of 80 gives 0.1.
-			float edge = 8f/edgeLength;
-			
-			return edge;
+			return 8f/edgeLength;
 		}
 
 		float GetFadeAngle()

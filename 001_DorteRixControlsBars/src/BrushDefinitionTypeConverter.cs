@@ -35,7 +35,7 @@ namespace DorteRix.Controls.Bars
     public override object ConvertTo(ITypeDescriptorContext context, CultureInfo culture, object value, Type destinationType)
     {
       // Stays null when value is not a BrushDefinition or when conversion throws.
-      object success = null;
+      object result = null;
 
       try
       {
@@ -63,12 +63,11 @@ namespace DorteRix.Controls.Bars
                                             bi.HotColor, bi.HotColorOpacity, 
                                             bi.HotFadeColor, bi.HotFadeColorOpacity};
 
-            InstanceDescriptor id = new InstanceDescriptor(ci, arrVals);
-            success = id;
+            result = new InstanceDescriptor(ci, arrVals);
           }
           else
           {
-            success = base.ConvertTo(context, culture, value, destinationType);
+            result = base.ConvertTo(context, culture, value, destinationType);
           }
         }
       }
@@ -77,12 +76,12 @@ namespace DorteRix.Controls.Bars
         ExceptionHandler.Process(exc);
       }
 
-      return success;
+      return result;
     }
 
     public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value)
     {
-      object success = null;
+      object result = null;
 
       try
       {
@@ -90,11 +89,11 @@ namespace DorteRix.Controls.Bars
         {
           InstanceDescriptor id = value as InstanceDescriptor;
           // Runs the constructor recorded in the descriptor to rebuild the object.
-          success = id.Invoke();
+          result = id.Invoke();
         }
         else
         {
-          success = base.ConvertFrom(context, culture, value);
+          result = base.ConvertFrom(context, culture, value);
         }
       }
       catch (Exception exc)
@@ -102,7 +101,7 @@ namespace DorteRix.Controls.Bars
         ExceptionHandler.Process(exc);
       }
 
-      return success;
+      return result;
     }
 
     public override bool GetCreateInstanceSupported(ITypeDescriptorContext context)
@@ -116,11 +115,11 @@ namespace DorteRix.Controls.Bars
     /// </summary>
     public override object CreateInstance(ITypeDescriptorContext context, IDictionary propertyValues)
     {
-      BrushDefinition success = new BrushDefinition();
+      BrushDefinition result = new BrushDefinition();
 
       try
       {
-        success = new BrushDefinition((BrushStyle)propertyValues["BrushStyle"], (Color)propertyValues["Color"], (int)propertyValues["ColorOpacity"],
+        result = new BrushDefinition((BrushStyle)propertyValues["BrushStyle"], (Color)propertyValues["Color"], (int)propertyValues["ColorOpacity"],
                                        (Color)propertyValues["FadeColor"], (int)propertyValues["FadeColorOpacity"], 
                                        (FadeDirection)propertyValues["FadeDirection"], 
                                        (Color)propertyValues["HotColor"], (int)propertyValues["HotColorOpacity"], 
@@ -131,7 +130,7 @@ namespace DorteRix.Controls.Bars
         ExceptionHandler.Process(exc);
       }
 
-      return success;
+      return result;
     }
   }
 }
