@@ -663,14 +663,14 @@ namespace DorteRix.Controls.Bars
 
                     if (DesignMode)
                     {
-                        ISelectionService dt = (ISelectionService)GetService(typeof(ISelectionService));
+                        ISelectionService selectionService = (ISelectionService)GetService(typeof(ISelectionService));
                         if ((ModifierKeys & Keys.Shift) == Keys.Shift)
                         {
-                            dt.SetSelectedComponents(new Component[] { button }, SelectionTypes.Toggle);
+                            selectionService.SetSelectedComponents(new Component[] { button }, SelectionTypes.Toggle);
                         }
                         else
                         {
-                            dt.SetSelectedComponents(new Component[] { button });
+                            selectionService.SetSelectedComponents(new Component[] { button });
                         }
                     }
                     else
@@ -997,7 +997,7 @@ namespace DorteRix.Controls.Bars
                 if (button != null && button.CheckGroupIdentifier == groupIdentifier && item != checkedItem && button.Checked == true)
                 {
                     button.SetChecked(false);
-                    OnSelectedItemChanged(button, checkedItem); //Indicate that button and checkedPanel have changed
+                    OnSelectedItemChanged(button, checkedItem); //Indicate that button and checkedItem have changed
                 }
             }
         }
@@ -1037,7 +1037,7 @@ namespace DorteRix.Controls.Bars
 
         internal void InitialiseExternalControl()
         {
-            ButtonBarButton firstVisibleEnabledPanelWithControl = GetFirstVisibleEnabledButtonWithControl();
+            ButtonBarButton firstVisibleEnabledButtonWithControl = GetFirstVisibleEnabledButtonWithControl();
 
             //Show the attached control attached the first visible enabled panel and hide all controls attached to panels that are not visible
             foreach (ButtonBarItem item in Items)
@@ -1045,7 +1045,7 @@ namespace DorteRix.Controls.Bars
                 ButtonBarButton button = item as ButtonBarButton;
                 if (button != null && button.Control != null)
                 {
-                    if (button == firstVisibleEnabledPanelWithControl)
+                    if (button == firstVisibleEnabledButtonWithControl)
                     {
                         UpdateExternalControlZOrder(button.Control);
                         button.Control.Show();
@@ -1615,7 +1615,7 @@ namespace DorteRix.Controls.Bars
             return textWidth;
         }
 
-        private Rectangle AdjustButtonBounds(bool atLeastOnSubButton, bool atLeastOnMenuIndicator, int buttonWidthWithoutGutter, ButtonBarButton button, Rectangle bounds, out Rectangle menuIndicatorRectangle)
+        private Rectangle AdjustButtonBounds(bool atLeastOneSubButton, bool atLeastOneMenuIndicator, int buttonWidthWithoutGutter, ButtonBarButton button, Rectangle bounds, out Rectangle menuIndicatorRectangle)
         {
             Rectangle buttonBounds = bounds;
 
@@ -1626,7 +1626,7 @@ namespace DorteRix.Controls.Bars
                 // In a vertical bar a plain button is widened to match the width of buttons that
                 // have sub buttons. An indicator button is widened by less, because the block
                 // below adds its indicator width again.
-                if (atLeastOnSubButton == true)
+                if (atLeastOneSubButton == true)
                 {
                     if (button.SubButton == false)
                     {
@@ -1640,7 +1640,7 @@ namespace DorteRix.Controls.Bars
                         }
                     }
                 }
-                else if ((atLeastOnMenuIndicator == true) && (button.ShowMenuIndicator == false))
+                else if ((atLeastOneMenuIndicator == true) && (button.ShowMenuIndicator == false))
                 {
                     // Shifting so we leave place for the menu indicator
                     buttonBounds = new Rectangle(buttonBounds.Left, buttonBounds.Top, buttonBounds.Width + pInternalSpacing + MenuIndicatorWidth, buttonBounds.Height);                        
@@ -1667,12 +1667,12 @@ namespace DorteRix.Controls.Bars
 
             #region Create ControlSurfaceItemColours
 
-            ControlSurfaceItemColor menuBarGraphicColor = new ControlSurfaceItemColor(button.ForeColor, ActiveForeColor, HotForeColor, PressedForeColor, CheckedForeColor, button.Checked ? ControlSurfaceState.Checked : ControlSurfaceState.Cold);
-            ControlSurfaceItemColor menuBarBackgroundColour = new ControlSurfaceItemColor(button.BackColor, ActiveBackColor, HotBackColor, PressedBackColor, CheckedBackColor, button.Checked ? ControlSurfaceState.Checked : ControlSurfaceState.Cold);
+            ControlSurfaceItemColor subButtonForeColor = new ControlSurfaceItemColor(button.ForeColor, ActiveForeColor, HotForeColor, PressedForeColor, CheckedForeColor, button.Checked ? ControlSurfaceState.Checked : ControlSurfaceState.Cold);
+            ControlSurfaceItemColor subButtonBackColor = new ControlSurfaceItemColor(button.BackColor, ActiveBackColor, HotBackColor, PressedBackColor, CheckedBackColor, button.Checked ? ControlSurfaceState.Checked : ControlSurfaceState.Cold);
             #endregion
 
             #region Create ButtonBarSubButtonGraphicsItem
-            ButtonBarSubButtonGraphicsItem subGraphicsItem = new ButtonBarSubButtonGraphicsItem(this, menuBarGraphicColor, menuBarBackgroundColour, button, subButtonBounds);
+            ButtonBarSubButtonGraphicsItem subGraphicsItem = new ButtonBarSubButtonGraphicsItem(this, subButtonForeColor, subButtonBackColor, button, subButtonBounds);
             button.AddGraphicsItem(subGraphicsItem);
             #endregion
             return subGraphicsItem;
@@ -2132,7 +2132,7 @@ namespace DorteRix.Controls.Bars
 
         private ButtonBarButton GetFirstVisibleEnabledButtonWithControl()
         {
-            ButtonBarButton firstVisibleEnabledPanel = null;
+            ButtonBarButton firstVisibleEnabledButton = null;
 
             foreach (ButtonBarItem item in Items)
             {
@@ -2144,22 +2144,22 @@ namespace DorteRix.Controls.Bars
                     // buttons.
                     if (button.CheckGroupIdentifier != "") //Get first checked visible enabled panel of the group
                     {
-                        ButtonBarButton checkedPanel = GetCheckedButton(button.CheckGroupIdentifier);
-                        if (checkedPanel != null)
+                        ButtonBarButton checkedButton = GetCheckedButton(button.CheckGroupIdentifier);
+                        if (checkedButton != null)
                         {
-                            firstVisibleEnabledPanel = checkedPanel;
+                            firstVisibleEnabledButton = checkedButton;
                             break;
                         }
                     }
                     else //Get first visible enabled panel
                     {
-                        firstVisibleEnabledPanel = button;
+                        firstVisibleEnabledButton = button;
                         break;
                     }
                 }
             }
 
-            return firstVisibleEnabledPanel;
+            return firstVisibleEnabledButton;
         }
 
         private ButtonBarButton GetCheckedButton(string checkGroupIdentifier)

@@ -67,8 +67,6 @@ namespace DorteRix.Controls.Bars
             if (clipRectangle.IntersectsWith(Bounds))
             {
                 ButtonBar buttonBar = (ButtonBar)Bar;
-                // Built with a null item, so this cast always yields null here.
-                ButtonBarButton item = (ButtonBarButton)Item;
 
                 buttonBar.Visualiser.DrawOverflowIndicator(graphics, this);
 

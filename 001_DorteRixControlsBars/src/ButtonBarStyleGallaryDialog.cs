@@ -289,11 +289,11 @@ namespace DorteRix.Controls.Bars
             Color displayColor;
             // Strips the surrounding brackets, so "[Tomato]" becomes "Tomato". A token shorter
             // than two characters makes Substring throw.
-            string color2 = color.Substring(1, color.Length - 2);
+            string colorText = color.Substring(1, color.Length - 2);
 
             // Is the color part of rgb or is it a colorname?
             //
-            string[] rgbList = color2.Split(',');
+            string[] rgbList = colorText.Split(',');
 
             if (rgbList.Length == 3)
             {
@@ -306,7 +306,7 @@ namespace DorteRix.Controls.Bars
             {
                 // Known and system colour names such as "ControlText" and "Transparent" resolve
                 // here. FromName does not throw for a name it does not know.
-                displayColor = Color.FromName(color2);
+                displayColor = Color.FromName(colorText);
             }
             return(displayColor);
         }
@@ -479,8 +479,8 @@ namespace DorteRix.Controls.Bars
 
                 // now loop through the other properties and apply the style
                 //
-                ButtonBarStyle style1 = (ButtonBarStyle)Enum.Parse(typeof(ButtonBarStyle), styleTokens[1]);
-                PropertyUtilities.SetDesignTimePropertyValue(pButtonBar, "Style", style1);
+                ButtonBarStyle barStyle = (ButtonBarStyle)Enum.Parse(typeof(ButtonBarStyle), styleTokens[1]);
+                PropertyUtilities.SetDesignTimePropertyValue(pButtonBar, "Style", barStyle);
                 this.SetButtonBarColors(true, pButtonBar, styleTokens);
             }
 

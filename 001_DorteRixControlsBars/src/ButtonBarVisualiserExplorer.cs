@@ -291,7 +291,7 @@ namespace DorteRix.Controls.Bars
             if (isSubButton)
             {
                 borderBounds = new Rectangle(graphicsItem.Bounds.Left, graphicsItem.Bounds.Top, graphicsItem.Bounds.Width, graphicsItem.Bounds.Height);
-                borderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderBounds, topTrim, trimSize, trimSize, topTrim, 4);
+                borderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderBounds, topTrim, trimSize, trimSize, topTrim, RectangleEdge.Left);
             }
             else
             {
@@ -398,9 +398,7 @@ namespace DorteRix.Controls.Bars
         {
             // The 45-degree gradient runs diagonally across the bar bounds, so the brush has to be
             // rebuilt when those bounds change.
-            Brush gradientBrush = new LinearGradientBrush(bounds, topColor, bottomColor, 45.0f);
-
-            return gradientBrush;
+            return new LinearGradientBrush(bounds, topColor, bottomColor, 45.0f);
         }
         #endregion
     }

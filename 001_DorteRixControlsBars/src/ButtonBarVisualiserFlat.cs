@@ -138,7 +138,7 @@ namespace DorteRix.Controls.Bars {
 			graphics.PixelOffsetMode = System.Drawing.Drawing2D.PixelOffsetMode.None;
 
 			if (isSubButton) {
-				DrawingUtilities.DrawThreeSidesOfRectangle(graphics, borderPen, graphicsItem.Bounds, 4);
+				DrawingUtilities.DrawThreeSidesOfRectangle(graphics, borderPen, graphicsItem.Bounds, RectangleEdge.Left);
 			}
 			else {
 				Rectangle borderRectangle = DrawingUtilities.FillToBorderRectangle(graphicsItem.Bounds);

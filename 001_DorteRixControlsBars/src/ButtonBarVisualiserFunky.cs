@@ -350,8 +350,8 @@ namespace DorteRix.Controls.Bars
 			Rectangle rectangle;
 
 			// Create temp buttons    
-			bool subButtonFocus = false;
-			bool subButtonSubFocus = false;
+			bool mainButtonPressed = false;
+			bool subButtonPressed = false;
 
 			// Check for subbutton
 			if (isSubButton)
@@ -364,10 +364,10 @@ namespace DorteRix.Controls.Bars
 				ButtonBarSubButtonGraphicsItem subButtonGI = button.GraphicsItems[1] as ButtonBarSubButtonGraphicsItem;
 
 				// Create status
-				subButtonFocus =
+				mainButtonPressed =
 					buttonGI.BackColor.State == ControlSurfaceState.Checked ||
 					buttonGI.BackColor.State == ControlSurfaceState.Pressed;
-				subButtonSubFocus =
+				subButtonPressed =
 					subButtonGI.BackColor.State == ControlSurfaceState.Checked ||
 					subButtonGI.BackColor.State == ControlSurfaceState.Pressed;
 			}
@@ -428,12 +428,12 @@ namespace DorteRix.Controls.Bars
 					{
 						// Three sided rectangle with rounding on top
 						path1 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle, 0, ROUNDING, 0, 0, 4);
+							false, rectangle, 0, ROUNDING, 0, 0, RectangleEdge.Left);
 						path2 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle2, 0, ROUNDING - 1, 0, 0, 4);
+							false, rectangle2, 0, ROUNDING - 1, 0, 0, RectangleEdge.Left);
 
-						// Draw the left inner border when only the sub button has focus
-						if (subButtonSubFocus && subButtonFocus == false)
+						// Draw the left inner border when only the sub button is pressed
+						if (subButtonPressed && mainButtonPressed == false)
 							graphics.DrawLine(innerBorderPen, rectangle2.Left, rectangle2.Top + 1, rectangle2.Left, rectangle2.Bottom);
 					}
 					else
@@ -459,12 +459,12 @@ namespace DorteRix.Controls.Bars
 					{
 						// Three sided rectangle with rounding on bottom
 						path1 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle, 0, 0, ROUNDING, 0, 4);
+							false, rectangle, 0, 0, ROUNDING, 0, RectangleEdge.Left);
 						path2 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle2, 0, 0, ROUNDING - 1, 0, 4);
+							false, rectangle2, 0, 0, ROUNDING - 1, 0, RectangleEdge.Left);
 
-						// Draw the left inner border when only the sub button has focus
-						if (subButtonSubFocus && subButtonFocus == false)
+						// Draw the left inner border when only the sub button is pressed
+						if (subButtonPressed && mainButtonPressed == false)
 							graphics.DrawLine(innerBorderPen, rectangle2.Left, rectangle2.Top + 1, rectangle2.Left, rectangle2.Bottom);
 					}
 					else
@@ -491,12 +491,12 @@ namespace DorteRix.Controls.Bars
 					{
 						// Rectangle with no rounding
 						path1 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle, 0, 0, 0, 0, 4);
+							false, rectangle, 0, 0, 0, 0, RectangleEdge.Left);
 						path2 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle2, 0, 0, 0, 0, 4);
+							false, rectangle2, 0, 0, 0, 0, RectangleEdge.Left);
 
-						// Draw the left inner border when only the sub button has focus
-						if (subButtonSubFocus && subButtonFocus == false)
+						// Draw the left inner border when only the sub button is pressed
+						if (subButtonPressed && mainButtonPressed == false)
 							graphics.DrawLine(innerBorderPen, rectangle2.Left, rectangle2.Top + 1, rectangle2.Left, rectangle2.Bottom);
 					}
 					else
@@ -522,12 +522,12 @@ namespace DorteRix.Controls.Bars
 					{
 						// Three sided rectangle with rounding on right
 						path1 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle, 0, ROUNDING, ROUNDING, 0, 4);
+							false, rectangle, 0, ROUNDING, ROUNDING, 0, RectangleEdge.Left);
 						path2 = DrawingUtilities.ThreeSidedRoundedRectangle(
-							false, rectangle2, 0, ROUNDING - 1, ROUNDING - 1, 0, 4);
+							false, rectangle2, 0, ROUNDING - 1, ROUNDING - 1, 0, RectangleEdge.Left);
 
-						// Draw the left inner border when only the sub button has focus
-						if (subButtonSubFocus && subButtonFocus == false)
+						// Draw the left inner border when only the sub button is pressed
+						if (subButtonPressed && mainButtonPressed == false)
 							graphics.DrawLine(innerBorderPen, rectangle2.Left, rectangle2.Top + 1, rectangle2.Left, rectangle2.Bottom);
 					}
 					else

@@ -306,9 +306,8 @@ namespace DorteRix.Controls.Bars
                     }
                     else if (isSubButton)
                     {
-                        // Three-sided path leaves the side shared with the main button open; the
-                        // last argument is ROUNDING - 2 = 4.
-                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, ROUNDING, 0, 0, (ROUNDING - 2));
+                        // Three-sided path leaves the left side, shared with the main button, open.
+                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, ROUNDING, 0, 0, RectangleEdge.Left);
                     }
                     else
                     {
@@ -322,7 +321,7 @@ namespace DorteRix.Controls.Bars
                     }
                     else if (isSubButton)
                     {
-                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, 0, ROUNDING, 0, (ROUNDING - 2));
+                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, 0, ROUNDING, 0, RectangleEdge.Left);
                     }
                     else
                     {
@@ -338,7 +337,7 @@ namespace DorteRix.Controls.Bars
                     }
                     else if (isSubButton)
                     {
-                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, 0, 0, 0, (ROUNDING - 2));
+                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, 0, 0, 0, RectangleEdge.Left);
                     }
                     else
                     {
@@ -352,7 +351,7 @@ namespace DorteRix.Controls.Bars
                     }
                     else if (isSubButton)
                     {
-                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, ROUNDING, ROUNDING, 0, (ROUNDING - 2));
+                        path = DrawingUtilities.ThreeSidedRoundedRectangle(false, borderRectangle, 0, ROUNDING, ROUNDING, 0, RectangleEdge.Left);
                     }
                     else
                     {

@@ -278,8 +278,8 @@ namespace DorteRix.Controls.Bars {
         innerBorderPath = DrawingUtilities.RoundedRectangle(false, innerBounds, ROUNDING - 1, 0, 0, ROUNDING - 1);
       }
       else if (isSubButton) {
-        outerBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false, bounds, 0, ROUNDING, ROUNDING, 0, 4);
-        innerBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false, innerBounds, 0, ROUNDING - 1, ROUNDING - 1, 0, 4);
+        outerBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false, bounds, 0, ROUNDING, ROUNDING, 0, RectangleEdge.Left);
+        innerBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false, innerBounds, 0, ROUNDING - 1, ROUNDING - 1, 0, RectangleEdge.Left);
       }
       else {
         outerBorderPath = DrawingUtilities.RoundedRectangle(false, bounds, ROUNDING, ROUNDING, ROUNDING, ROUNDING);

@@ -101,12 +101,12 @@ namespace DorteRix.Controls.Bars
 			// whenever those bounds change.
 			pBackgroundBrush = CreateBrush(true, false, pButtonBar.ButtonBarBounds, topEndColor, botEndColor);
 
-			Color pen = ColorManagement.ModifyIntensity(pButtonBar.BackColor, 0.75f);
+			Color lineColor = ColorManagement.ModifyIntensity(pButtonBar.BackColor, 0.75f);
 
 			if (pLinePen != null)
 				pLinePen.Dispose();
 
-			pLinePen = new Pen(pen);
+			pLinePen = new Pen(lineColor);
 
 			// If there is no overflow item, the chevron rectangle stays empty.
 			pChevronRectangle = Rectangle.Empty;
@@ -299,7 +299,7 @@ namespace DorteRix.Controls.Bars
 		/// <param name="innerBorderPen">The inner border pen.</param>
 		private void CreateDrawingTools(Rectangle bounds, ControlSurfaceItemColor color, out Brush backgroundBrush, out Pen outerBorderPen, out Pen innerBorderPen)
 		{
-			bool active = color.IsDepressed;
+			bool depressed = color.IsDepressed;
 
 			Rectangle brushBounds;
 
@@ -313,7 +313,7 @@ namespace DorteRix.Controls.Bars
 			Color topEndColor = Color.FromArgb(color.CurrentOpacity, Color.White);
 			Color botEndColor = color.CurrentColor;
 
-			backgroundBrush = this.CreateBrush(false, active, brushBounds, topEndColor, botEndColor);
+			backgroundBrush = this.CreateBrush(false, depressed, brushBounds, topEndColor, botEndColor);
 
 			Color borderColor = ColorManagement.ModifyIntensity(color.CurrentColor, 0.75f);
 

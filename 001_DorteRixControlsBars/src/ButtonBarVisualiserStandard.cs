@@ -235,7 +235,7 @@ namespace DorteRix.Controls.Bars
 
             if (isSubButton)
             {
-                DrawingUtilities.DrawThreeSidesOfRectangle(graphics, borderPen, graphicsItem.Bounds, 4);   
+                DrawingUtilities.DrawThreeSidesOfRectangle(graphics, borderPen, graphicsItem.Bounds, RectangleEdge.Left);   
             }
             else
             {

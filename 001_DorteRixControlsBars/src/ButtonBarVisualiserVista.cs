@@ -369,11 +369,11 @@ namespace DorteRix.Controls.Bars
 				// Three-sided outline for the sub-button, which leaves the side shared with the
 				// main button open.
 				outerBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false,
-						outerRectangle, 0, ROUNDING, ROUNDING, 0, 4);
+						outerRectangle, 0, ROUNDING, ROUNDING, 0, RectangleEdge.Left);
 				middleBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false,
-						middleRectangle, 0, ROUNDING - 2, ROUNDING - 2, 0, 4);
+						middleRectangle, 0, ROUNDING - 2, ROUNDING - 2, 0, RectangleEdge.Left);
 				innerBorderPath = DrawingUtilities.ThreeSidedRoundedRectangle(false,
-						innerRectangle, 0, ROUNDING - 3, ROUNDING - 3, 0, 4);
+						innerRectangle, 0, ROUNDING - 3, ROUNDING - 3, 0, RectangleEdge.Left);
 			}
 			else
 			{

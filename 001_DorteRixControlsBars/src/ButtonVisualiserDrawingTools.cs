@@ -66,12 +66,12 @@ namespace DorteRix.Controls.Bars
 		/// optional separator line, and then either a light inner border or an edge-light effect.
 		/// The shared side is left open so the two halves join up.
 		/// </summary>
-		public static void DrawVistaButtonBackground(bool office2007Style, Graphics graphics, bool subButton, CommandButton commandButton, Rectangle itemBounds, Color mainBackColor, Color maniBackColorStart, Color mainBackColorEnd, CommandItemState state, Color backColor, Color lightBackColor, Color darkBackColor)
+		public static void DrawVistaButtonBackground(bool office2007Style, Graphics graphics, bool subButton, CommandButton commandButton, Rectangle itemBounds, Color mainBackColor, Color mainBackColorStart, Color mainBackColorEnd, CommandItemState state, Color backColor, Color lightBackColor, Color darkBackColor)
 		{
 			Rectangle topHalf, bottomHalf;
 			Rectangle topHalfFillRectangle = Rectangle.Empty, bottomHalfFillRectangle = Rectangle.Empty;
 			int rounding = 3;
-			Rectangle innerBitBounds = Rectangle.Empty;
+			Rectangle outerBorderBounds = Rectangle.Empty;
 			Rectangle clientRectangle = commandButton.ItemClientRectangle;
 
 			Rectangle topClientHalf, bottomClientHalf;
@@ -97,21 +97,21 @@ namespace DorteRix.Controls.Bars
 			if (bottomHalf != Rectangle.Empty)
 				bottomHalfFill = DrawingUtilities.RoundedRectangle(true, bottomHalfFillRectangle, 0, 0, bottomRightRounding, bottomLeftRounding);
 
-			innerBitBounds = itemBounds;
+			outerBorderBounds = itemBounds;
 
-			Rectangle outerBorderRectangle = CreateInlineRectangle(subButton, commandButton, itemBounds);
+			Rectangle innerBorderRectangle = CreateInlineRectangle(subButton, commandButton, itemBounds);
 
 			// The edge handed to the three-sided border paths is the one left open. For a sub
 			// button it is the side opposite its position; for the main button it is the side
 			// where the sub button sits.
-			int thingo = -1;
+			int excludedSide = RectangleEdge.UndefinedSide;
 			if (subButton)
-				thingo = RectangleEdge.SubItemPositionToOppositeSide(commandButton.SubButtonPosition);
+				excludedSide = RectangleEdge.SubItemPositionToOppositeSide(commandButton.SubButtonPosition);
 			else
-				thingo = RectangleEdge.SubItemPositionToSide(commandButton.SubButtonPosition);
+				excludedSide = RectangleEdge.SubItemPositionToSide(commandButton.SubButtonPosition);
 
-			GraphicsPath outerBorder = DrawingUtilities.ThreeSidedRoundedRectangle(false, innerBitBounds, rounding, thingo);
-			GraphicsPath innerBorder = DrawingUtilities.ThreeSidedRoundedRectangle(false, outerBorderRectangle, rounding - 1, thingo);
+			GraphicsPath outerBorder = DrawingUtilities.ThreeSidedRoundedRectangle(false, outerBorderBounds, rounding, excludedSide);
+			GraphicsPath innerBorder = DrawingUtilities.ThreeSidedRoundedRectangle(false, innerBorderRectangle, rounding - 1, excludedSide);
 			Brush topBrush = null, bottomBrush = null;
 			Pen mainBackgroundPen = new Pen(mainBackColorEnd);
 			Pen borderPen = null;
@@ -149,15 +149,15 @@ namespace DorteRix.Controls.Bars
 			{
 				// While the button is pressed, checked or sub-pressed, the edge-light effect
 				// replaces the light inner border.
-				bool isActive = commandButton.Pressed || commandButton.Checked || (subButton && commandButton.SubPressed);
-				if (!isActive)
+				bool isPressed = commandButton.Pressed || commandButton.Checked || (subButton && commandButton.SubPressed);
+				if (!isPressed)
 				{
 					borderPen = new Pen(lightBackColor);
 					graphics.DrawPath(borderPen, innerBorder);
 				}
 				else
 				{
-					DrawingUtilities.DrawEdgeLightEffect(graphics, commandButton.CurrentOpacity, true, innerBitBounds, rounding - 1, thingo);
+					DrawingUtilities.DrawEdgeLightEffect(graphics, commandButton.CurrentOpacity, true, outerBorderBounds, rounding - 1, excludedSide);
 				}
 			}
 
@@ -260,45 +260,45 @@ namespace DorteRix.Controls.Bars
 		/// </summary>
 		private static Rectangle CreateInlineRectangle(bool subButton, CommandButton commandButton, Rectangle itemBounds)	
 		{
-			Rectangle outerBorderRectangle = Rectangle.Empty;
+			Rectangle innerBorderRectangle = Rectangle.Empty;
 
 			switch (commandButton.SubButtonPosition)
 			{
 				case Position.None:
-					outerBorderRectangle = itemBounds;
-					outerBorderRectangle.Inflate(-1, -1);
+					innerBorderRectangle = itemBounds;
+					innerBorderRectangle.Inflate(-1, -1);
 					break;
 
 				case Position.Top:
 					if (subButton)
-						outerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 2, itemBounds.Height);
+						innerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 2, itemBounds.Height);
 					else
-						outerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top, itemBounds.Width - 2, itemBounds.Height - 1);
+						innerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top, itemBounds.Width - 2, itemBounds.Height - 1);
 					break;
 
 				case Position.Bottom:
 					if (subButton)
-						outerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top, itemBounds.Width - 2, itemBounds.Height - 1);
+						innerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top, itemBounds.Width - 2, itemBounds.Height - 1);
 					else
-						outerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 2, itemBounds.Height - 1);
+						innerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 2, itemBounds.Height - 1);
 					break;
 
 				case Position.Left:
 					if (subButton)
-						outerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
+						innerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
 					else
-						outerBorderRectangle = new Rectangle(itemBounds.Left, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
+						innerBorderRectangle = new Rectangle(itemBounds.Left, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
 					break;
 
 				case Position.Right:
 					if (subButton)
-						outerBorderRectangle = new Rectangle(itemBounds.Left, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
+						innerBorderRectangle = new Rectangle(itemBounds.Left, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
 					else
-						outerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
+						innerBorderRectangle = new Rectangle(itemBounds.Left + 1, itemBounds.Top + 1, itemBounds.Width - 1, itemBounds.Height - 2);
 					break;
 			}
 			
-			return outerBorderRectangle;
+			return innerBorderRectangle;
 		}
 
 		private static void DrawSeparator(Graphics graphics, Pen pen, bool subButton, CommandButton commandButton, Rectangle itemBounds, CommandItemState state)

@@ -79,7 +79,7 @@ namespace DorteRix.Controls.Bars
 			graphics.PixelOffsetMode = PixelOffsetMode.None;
 			graphics.DrawPath(pen, backgroundPath);
 
-			DrawingUtilities.DrawEdgeLightEffect(graphics, commandButton.CurrentOpacity, pressed, commandButton.ItemClientRectangle, 3, -1);
+			DrawingUtilities.DrawEdgeLightEffect(graphics, commandButton.CurrentOpacity, pressed, commandButton.ItemClientRectangle, 3, RectangleEdge.UndefinedSide);
 
 			pen.Dispose();
 			brush.Dispose();

@@ -81,7 +81,7 @@ namespace DorteRix.Controls.Bars
 			graphics.DrawPath(borderPen,borderPath);
 			graphics.SmoothingMode = SmoothingMode.None;
 			
-			DrawingUtilities.DrawEdgeLightEffect(graphics,commandButton.CurrentOpacity,pressed,commandButton.ItemClientRectangle,PixelBorderWidth,-1);
+			DrawingUtilities.DrawEdgeLightEffect(graphics,commandButton.CurrentOpacity,pressed,commandButton.ItemClientRectangle,PixelBorderWidth,RectangleEdge.UndefinedSide);
 			
 			borderPen.Dispose();
 			brush.Dispose();

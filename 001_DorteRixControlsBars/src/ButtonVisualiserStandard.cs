@@ -79,7 +79,7 @@ namespace DorteRix.Controls.Bars
 			graphics.DrawPath(borderPen, borderPath);
 			graphics.SmoothingMode = SmoothingMode.None;
 
-			DrawingUtilities.DrawEdgeLightEffect(graphics, commandButton.CurrentOpacity, pressed, commandButton.ItemClientRectangle, Rounding, -1);
+			DrawingUtilities.DrawEdgeLightEffect(graphics, commandButton.CurrentOpacity, pressed, commandButton.ItemClientRectangle, Rounding, RectangleEdge.UndefinedSide);
 
 			fillPath.Dispose();
 			borderPath.Dispose();
