@@ -63,9 +63,7 @@ namespace DorteRix.Controls.Bars {
       AddControls(vInstance, vControls);
       vControls.Sort(new ControlNameComparer());
 
-      StandardValuesCollection vCollection = new StandardValuesCollection(vControls);
-
-      return vCollection;
+      return new StandardValuesCollection(vControls);
     }
 
     /// <summary>

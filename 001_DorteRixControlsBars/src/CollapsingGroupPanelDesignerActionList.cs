@@ -258,7 +258,7 @@ namespace DorteRix.Controls.Bars {
         IDesignerHost host = (IDesignerHost)GetService(typeof(IDesignerHost));
         // Once the style is applied, the callback reconnects brushes and pens to animation and
         // change notification.
-        StyleManager.ApplyStyle(pCollapsingGroupPanel, host, new StyleManager.StyleAppliedCallback(StyleAppiedCallback));
+        StyleManager.ApplyStyle(pCollapsingGroupPanel, host, new StyleManager.StyleAppliedCallback(OnStyleApplied));
       }
       catch (System.Exception
       exception) {
@@ -289,7 +289,7 @@ namespace DorteRix.Controls.Bars {
     /// panel's animator and its PropertyChanged handler. Running this twice on the same objects
     /// adds a second handler to each.
     /// </summary>
-    private void StyleAppiedCallback() {
+    private void OnStyleApplied() {
       pCollapsingGroupPanel.HeaderBrush.InitialiseAnimationSupport(pCollapsingGroupPanel.Animator);
       pCollapsingGroupPanel.HeaderLineBrush.InitialiseAnimationSupport(pCollapsingGroupPanel.Animator);
       pCollapsingGroupPanel.BodyBrush.InitialiseAnimationSupport(pCollapsingGroupPanel.Animator);

@@ -219,18 +219,18 @@ namespace DorteRix.Controls.Bars {
                     pPanel.CollapsedHeight = Math.Max(headerLength, headerImageLength) + pPanel.ExpandedHeight - Math.Min(footerImageLength, bottomBorderAndFooterLength);
                 } else {
                     
-                    int extraBottomLength;
+                    int collapsedBottomLength;
 
                     // Without a footer, the collapsed panel ends one border width below the header
                     // band. An image hanging lower wins instead, and in that case no extra border
                     // width is added.
                     if (headerImageLength > headerLength + pPanel.BorderWidth) {
-                        extraBottomLength = headerImageLength;
+                        collapsedBottomLength = headerImageLength;
                     } else {
-                        extraBottomLength = headerLength + pPanel.BorderWidth;
+                        collapsedBottomLength = headerLength + pPanel.BorderWidth;
                     }
 
-                    pPanel.CollapsedHeight = extraBottomLength + pPanel.Padding.Bottom;
+                    pPanel.CollapsedHeight = collapsedBottomLength + pPanel.Padding.Bottom;
                 }
 
                 pPanel.CollapsedWidth = pPanel.ExpandedWidth;
@@ -622,9 +622,9 @@ namespace DorteRix.Controls.Bars {
             int availableY = pPanel.Padding.Top + headerLeading + pPanel.BorderWidth;
             int availableX = pPanel.Padding.Left + pPanel.BorderWidth;
 
-            int halfHeaderBorder = (int)(pPanel.HeaderBorderWidth / 2);
-            int doubleHeaderBorder = (int)(2 * pPanel.HeaderBorderWidth);
-            int singleHeaderBorder = (int)(pPanel.HeaderBorderWidth);
+            int halfHeaderBorder = pPanel.HeaderBorderWidth / 2;
+            int doubleHeaderBorder = 2 * pPanel.HeaderBorderWidth;
+            int singleHeaderBorder = pPanel.HeaderBorderWidth;
 
             // define the bounds of the header
             pHeaderBounds = new Rectangle(availableX, availableY, pPanel.Width - pPanel.Padding.Horizontal - 2 * pPanel.BorderWidth, headerHeight);
@@ -718,16 +718,16 @@ namespace DorteRix.Controls.Bars {
 
         private void LayoutFooter(int footerTrailing) {
             int footerHeight = CalculateFooterHeight();
-            int dockBorder = (int)(pPanel.FooterBorderWidth / 2);
-            int singleFooterBorder = (int)(pPanel.FooterBorderWidth);
-            int doubleFooterBorder = (int)(2 * pPanel.FooterBorderWidth);
+            int halfFooterBorder = pPanel.FooterBorderWidth / 2;
+            int singleFooterBorder = pPanel.FooterBorderWidth;
+            int doubleFooterBorder = 2 * pPanel.FooterBorderWidth;
             int width = pPanel.Width - pPanel.Padding.Horizontal - 2 * pPanel.BorderWidth;
             int x = pPanel.Padding.Left + pPanel.BorderWidth;
             int y = pPanel.Height - (pPanel.Padding.Bottom + footerTrailing + pPanel.BorderWidth + footerHeight);
 
             pFooterBounds = new Rectangle(x, y, width, footerHeight);
             // A zero-height footer gets empty border and body heights instead of negative ones.
-            pFooterBorderRectangle = new Rectangle(x + dockBorder, y + dockBorder, width - singleFooterBorder, footerHeight > 0 ? footerHeight - singleFooterBorder : 0);
+            pFooterBorderRectangle = new Rectangle(x + halfFooterBorder, y + halfFooterBorder, width - singleFooterBorder, footerHeight > 0 ? footerHeight - singleFooterBorder : 0);
             pFooterBodyBounds = new Rectangle(x + singleFooterBorder, y + singleFooterBorder, width - doubleFooterBorder, footerHeight > 0 ? footerHeight - doubleFooterBorder : 0);
 
             // define the rectangles to which the image, text and control are fitted
@@ -740,55 +740,55 @@ namespace DorteRix.Controls.Bars {
             LayoutFooterText(footerClientBounds);
         }
 
-        private void LayoutFooterImage(Rectangle footerBody) {
+        private void LayoutFooterImage(Rectangle footerClientBounds) {
             int imageWidth = pPanel.FooterImage == null ? 0 : pPanel.FooterImage.Width;
             int imageHeight = pPanel.FooterImage == null ? 0 : pPanel.FooterImage.Height;
             int imageY = 0;
 
             switch (pPanel.FooterImageLayout) {
                 case CollapsingGroupPanelImageLayout.ExtendAbove:
-                    imageY = footerBody.Bottom - imageHeight;
+                    imageY = footerClientBounds.Bottom - imageHeight;
                     break;
                 case CollapsingGroupPanelImageLayout.Central:
-                    imageY = (footerBody.Top + footerBody.Bottom) / 2 - imageHeight / 2;
+                    imageY = (footerClientBounds.Top + footerClientBounds.Bottom) / 2 - imageHeight / 2;
                     break;
                 case CollapsingGroupPanelImageLayout.ExtendBelow:
-                    imageY = footerBody.Top;
+                    imageY = footerClientBounds.Top;
                     break;
                 case CollapsingGroupPanelImageLayout.SizeToImage:
-                    imageY = footerBody.Top + (footerBody.Height - imageHeight) / 2;
+                    imageY = footerClientBounds.Top + (footerClientBounds.Height - imageHeight) / 2;
                     break;
             }
 
             switch (pPanel.FooterImageAlign) {
 
                 case HorizontalAlignment.Left:
-                    pFooterImageBounds = new Rectangle(footerBody.Left, imageY, imageWidth, imageHeight);
+                    pFooterImageBounds = new Rectangle(footerClientBounds.Left, imageY, imageWidth, imageHeight);
                     break;
 
                 case HorizontalAlignment.Center:
-                    pFooterImageBounds = new Rectangle(footerBody.Left + (footerBody.Width - imageWidth) / 2, imageY, imageWidth, imageHeight);
+                    pFooterImageBounds = new Rectangle(footerClientBounds.Left + (footerClientBounds.Width - imageWidth) / 2, imageY, imageWidth, imageHeight);
                     break;
 
                 case HorizontalAlignment.Right:
-                    pFooterImageBounds = new Rectangle(footerBody.Right - imageWidth, imageY, imageWidth, imageHeight);
+                    pFooterImageBounds = new Rectangle(footerClientBounds.Right - imageWidth, imageY, imageWidth, imageHeight);
                     break;
             }
         }
 
-        private void LayoutFooterText(Rectangle footerBody) {
+        private void LayoutFooterText(Rectangle footerClientBounds) {
             int maxTextWidth = CalculateFooterMaximumTextWidth();
-            int textX = footerBody.Left;
+            int textX = footerClientBounds.Left;
 
             if (pPanel.FooterImageAlign == HorizontalAlignment.Left) {
-                // FooterImageBounds.Right equals footerBody.Left when there is no image, so the
-                // text starts at the client edge.
+                // FooterImageBounds.Right equals footerClientBounds.Left when there is no image, so
+                // the text starts at the client edge.
                 textX = FooterImageBounds.Right;
 
                 if (FooterImageBounds.Width > 0) textX += pInternalMargin;
             }
 
-            pFooterTextBounds = new Rectangle(textX, footerBody.Top, maxTextWidth, footerBody.Height);
+            pFooterTextBounds = new Rectangle(textX, footerClientBounds.Top, maxTextWidth, footerClientBounds.Height);
         }
 
         private void LayoutFooterLine() {
@@ -803,9 +803,9 @@ namespace DorteRix.Controls.Bars {
             int width = pPanel.Width - pPanel.Padding.Horizontal - 2 * pPanel.BorderWidth;
             int y = HeaderLineBounds.Bottom;
             int height = FooterLineBounds.Top - HeaderLineBounds.Bottom;
-            int halfBodyBorder = (int)(pPanel.BodyBorderWidth / 2);
-            int singleBodyBorder = (int)pPanel.BodyBorderWidth;
-            int doubleBodyBorder = (int)(2 * pPanel.BodyBorderWidth);
+            int halfBodyBorder = pPanel.BodyBorderWidth / 2;
+            int singleBodyBorder = pPanel.BodyBorderWidth;
+            int doubleBodyBorder = 2 * pPanel.BodyBorderWidth;
 
             // A panel too short for header and footer lines gets a zero-height body instead of a
             // negative one.

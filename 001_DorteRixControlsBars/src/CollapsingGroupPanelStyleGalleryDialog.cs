@@ -205,7 +205,7 @@ namespace DorteRix.Controls.Bars {
             this.buttonOk.TabIndex = 0;
             this.buttonOk.Text = "Ok";
             this.buttonOk.TextImageRelation = System.Windows.Forms.TextImageRelation.Overlay;
-            this.buttonOk.Click += new System.EventHandler(this.buttonApply_Click);
+            this.buttonOk.Click += new System.EventHandler(this.buttonOk_Click);
             // 
             // groupBox1
             // 
@@ -754,7 +754,7 @@ namespace DorteRix.Controls.Bars {
         /// Wired to the OK button's Click. Any failure while writing to the target panel is passed
         /// to ExceptionHandler instead of escaping from the event.
         /// </summary>
-        private void buttonApply_Click(object sender, EventArgs e) {
+        private void buttonOk_Click(object sender, EventArgs e) {
             try {
                 ApplyCurrentStyle();
             }

@@ -10,8 +10,7 @@ namespace DorteRix.Controls.Bars {
 	internal class Configuration<TBarItem> where TBarItem : BarItem {
 		public static string GetDefaultConfigurationFilename(string parentFormName, string componentName) {
 			string filename = parentFormName + "." + componentName + ".xml";
-			string defaultConfigurationFilename = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + @"\DorteRix\Controls\Bars\" + filename;
-			return defaultConfigurationFilename;
+			return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + @"\DorteRix\Controls\Bars\" + filename;
 		}
 		public static void SaveConfiguration(Form parentForm, string filename, Bar bar, BarItemCollection<TBarItem> barItems) {
 			ConfigurationInformation configurationInformation = new ConfigurationInformation();

@@ -110,20 +110,20 @@ namespace DorteRix.Controls.Bars
 
 			// With -1 the shrink is skipped, because RoundedRectangle applies its own one-pixel
 			// shrink. Doing it here as well would shrink the outline twice.
-			if ( !forFilling && excludedSide != -1 )
+			if ( !forFilling && excludedSide != RectangleEdge.UndefinedSide )
 			{
 				bounds = new Rectangle( bounds.Left, bounds.Top, bounds.Width - 1, bounds.Height - 1 );
 			}
 
 			switch ( excludedSide )
 			{
-				case -1:
+				case RectangleEdge.UndefinedSide:
 					// Replaces the empty path created above with a closed, fully rounded figure.
 					path = RoundedRectangle( forFilling, bounds, topLeftRounding, topRightRounding, bottomRightRounding, bottomLeftRounding );
 					break;
 				// Runs down the right side, along the bottom and up the left side, ending at the
 				// top corners without a closing segment.
-				case 1: // exclude top
+				case RectangleEdge.Top: // exclude top
 					path.AddLine( new Point( bounds.Right, bounds.Top ), new Point( bounds.Right, bounds.Bottom - bottomRightRounding ) );
 					if ( bottomRightRounding > 0 )
 					{
@@ -136,7 +136,7 @@ namespace DorteRix.Controls.Bars
 					}
 					path.AddLine( new Point( bounds.Left, bounds.Bottom - bottomLeftRounding ), new Point( bounds.Left, bounds.Top ) );
 					break;
-				case 2: // exclude bottom
+				case RectangleEdge.Bottom: // exclude bottom
 					path.AddLine( new Point( bounds.Left, bounds.Bottom ), new Point( bounds.Left, bounds.Top + topLeftRounding ) );
 					if ( topLeftRounding > 0 )
 					{
@@ -149,7 +149,7 @@ namespace DorteRix.Controls.Bars
 					}
 					path.AddLine( new Point( bounds.Right, bounds.Top + topRightRounding ), new Point( bounds.Right, bounds.Bottom ) );
 					break;
-				case 4: // exclude left
+				case RectangleEdge.Left: // exclude left
 					path.AddLine( new Point( bounds.Left, bounds.Top ), new Point( bounds.Right - topRightRounding, bounds.Top ) );
 					if ( topRightRounding > 0 )
 					{
@@ -162,7 +162,7 @@ namespace DorteRix.Controls.Bars
 					}
 					path.AddLine( new Point( bounds.Right - bottomRightRounding, bounds.Bottom ), new Point( bounds.Left, bounds.Bottom ) );
 					break;
-				case 8: // exclude right
+				case RectangleEdge.Right: // exclude right
 					path.AddLine( new Point( bounds.Right, bounds.Bottom ), new Point( bounds.Left + bottomLeftRounding, bounds.Bottom ) );
 					if ( bottomLeftRounding > 0 )
 					{
@@ -244,27 +244,27 @@ namespace DorteRix.Controls.Bars
 			graphics.DrawRectangle( pen, adjusted );
 		}
 
-		public static void DrawThreeSidesOfRectangle( Graphics graphics, Pen pen, Rectangle rectangle, int exludedSide )
+		public static void DrawThreeSidesOfRectangle( Graphics graphics, Pen pen, Rectangle rectangle, int excludedSide )
 		{
 			// Adjust Right and Bottom because Right - Left and Bottom - Top are the actual pixel dimensions (i.e. Rectangle.Width - 1 and Rectangle.Height - 1)
 			Rectangle adjusted = new Rectangle( rectangle.Left, rectangle.Top, rectangle.Width - 1, rectangle.Height - 1 );
 
 			// The result of ExcludeSide is tested bit by bit against the RectangleEdge flags, and
 			// each set flag draws one side.
-			int fullSide = RectangleEdge.ExcludeSide( exludedSide );
-			if ( ( fullSide & RectangleEdge.Top ) != 0 )
+			int sides = RectangleEdge.ExcludeSide( excludedSide );
+			if ( ( sides & RectangleEdge.Top ) != 0 )
 			{
 				graphics.DrawLine( pen, adjusted.Left, adjusted.Top, adjusted.Right, adjusted.Top );
 			}
-			if ( ( fullSide & RectangleEdge.Right ) != 0 )
+			if ( ( sides & RectangleEdge.Right ) != 0 )
 			{
 				graphics.DrawLine( pen, adjusted.Right, adjusted.Top, adjusted.Right, adjusted.Bottom );
 			}
-			if ( ( fullSide & RectangleEdge.Bottom ) != 0 )
+			if ( ( sides & RectangleEdge.Bottom ) != 0 )
 			{
 				graphics.DrawLine( pen, adjusted.Right, adjusted.Bottom, adjusted.Left, adjusted.Bottom );
 			}
-			if ( ( fullSide & RectangleEdge.Left ) != 0 )
+			if ( ( sides & RectangleEdge.Left ) != 0 )
 			{
 				graphics.DrawLine( pen, adjusted.Left, adjusted.Bottom, adjusted.Left, adjusted.Top );
 			}

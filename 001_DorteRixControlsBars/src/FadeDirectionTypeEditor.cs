@@ -37,13 +37,13 @@ namespace DorteRix.Controls.Bars {
       IWindowsFormsEditorService edSvc = (IWindowsFormsEditorService)provider.GetService(typeof(IWindowsFormsEditorService));
 
       // A null value starts the picker at N.
-      FadeDirection styleType = FadeDirection.N;
+      FadeDirection fadeDirection = FadeDirection.N;
 
       if (value != null) {
-        styleType = (FadeDirection)value;
+        fadeDirection = (FadeDirection)value;
       }
 
-      FadeDirectionTypeEditorControl fadeDirectionTypeEditorControl = new FadeDirectionTypeEditorControl(edSvc, styleType);
+      FadeDirectionTypeEditorControl fadeDirectionTypeEditorControl = new FadeDirectionTypeEditorControl(edSvc, fadeDirection);
       // DropDownControl blocks until the drop-down closes, so the value read next is the user's
       // final choice.
       edSvc.DropDownControl(fadeDirectionTypeEditorControl);

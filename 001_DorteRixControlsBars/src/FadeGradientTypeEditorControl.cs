@@ -71,7 +71,7 @@ namespace DorteRix.Controls.Bars {
 			pEditorService.CloseDropDown();
 		}
 
-		private void FadeDirectionTypeEditorControl_Load(object sender, System.EventArgs e) {
+		private void FadeGradientTypeEditorControl_Load(object sender, System.EventArgs e) {
 			int left = Left + (Width - panel.Width) / 2;
 			int top = Top + (Height - panel.Height) / 2;
 			if (left < 0) {
@@ -232,7 +232,7 @@ namespace DorteRix.Controls.Bars {
 			this.Controls.Add(this.panel);
 			this.Name = "FadeGradientTypeEditorControl";
 			this.Size = new System.Drawing.Size(66, 216);
-			this.Load += new System.EventHandler(this.FadeDirectionTypeEditorControl_Load);
+			this.Load += new System.EventHandler(this.FadeGradientTypeEditorControl_Load);
 			this.panel.ResumeLayout(false);
 			this.ResumeLayout(false);
 		}

@@ -185,7 +185,7 @@ namespace DorteRix.Controls.Bars
             this.Controls.Add(this.panel);
             this.Name = "FadeLocationTypeEditorControl";
             this.Size = new System.Drawing.Size(62, 151);
-            this.Load += new System.EventHandler(this.FadeDirectionTypeEditorControl_Load);
+            this.Load += new System.EventHandler(this.FadeLocationTypeEditorControl_Load);
             this.panel.ResumeLayout(false);
             this.ResumeLayout(false);
         }
@@ -258,7 +258,7 @@ namespace DorteRix.Controls.Bars
 
         #region Events - Private
 
-        private void FadeDirectionTypeEditorControl_Load(object sender, EventArgs e)
+        private void FadeLocationTypeEditorControl_Load(object sender, EventArgs e)
         {
             // Centers the panel in the control; a negative offset is clamped to 0 so the panel
             // never starts left of or above the origin.

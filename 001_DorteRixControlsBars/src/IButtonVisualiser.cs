@@ -26,7 +26,7 @@ namespace DorteRix.Controls.Bars {
 		/// blended against the main background.
 		/// </summary>
 		void DrawSubButtonBackground(Rectangle clipRectangle, Graphics graphics, CommandButton commandButton, Rectangle itemBounds,
-			Color mainBackColor, Color mainBackColorStart, Color mainBackColorEdnd, CommandItemState state,
+			Color mainBackColor, Color mainBackColorStart, Color mainBackColorEnd, CommandItemState state,
 			Color backColor, Color backColorStart, Color backColorEnd);
 
 		void DrawAdornments(Rectangle clipRectangle, Graphics graphics, CommandButton commandButton);

@@ -6,6 +6,6 @@ namespace DorteRix.Controls.Bars {
 	/// Modifier keys arrive separately from the key itself.
 	/// </summary>
 	internal interface IKeyPressOperation {
-		void Perform(Keys modifies, Keys key);
+		void Perform(Keys modifiers, Keys key);
 	}
 }

@@ -16,6 +16,6 @@ namespace DorteRix.Controls.Bars {
 		void PaintFooter(SideBar sideBar, Graphics graphics);
 		void PaintButtonBackground(SideBar sideBar, Graphics graphics, Rectangle bounds, ControlSurfaceItemColor color);
 		void PaintSeparator(SideBar sideBar, Graphics graphics, Point start, Point end);
-		void PaintMenuButtonGlyph(SideBar pSideBar, Graphics graphics, Rectangle bounds);
+		void PaintMenuButtonGlyph(SideBar sideBar, Graphics graphics, Rectangle bounds);
 	}
 }

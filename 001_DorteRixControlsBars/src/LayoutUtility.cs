@@ -352,12 +352,12 @@ namespace DorteRix.Controls.Bars
 							// and image 30 in height 44 with margin 4 give a text height of 10 and
 							// an image height of 30.
 							float textPercentage = (float)textHeight/(float)(textHeight + imageHeight);
-							int textameSize = (int)Math.Round(textPercentage*(bounds.Height - internalMargin));
-							int imageameSize = bounds.Height - internalMargin - textameSize;
-							textBounds = new Rectangle(bounds.Left, bounds.Top, bounds.Width, textameSize);
+							int textBoundsHeight = (int)Math.Round(textPercentage*(bounds.Height - internalMargin));
+							int imageBoundsHeight = bounds.Height - internalMargin - textBoundsHeight;
+							textBounds = new Rectangle(bounds.Left, bounds.Top, bounds.Width, textBoundsHeight);
 							imageBounds = new Rectangle(bounds.Left,
 								textBounds.Bottom + internalMargin,
-								bounds.Width, imageameSize);
+								bounds.Width, imageBoundsHeight);
 						}
 						break;
 					case TextImageRelation.ImageAboveText:
@@ -380,11 +380,11 @@ namespace DorteRix.Controls.Bars
 						else
 						{
 							float imagePercentage = (float)imageHeight/(float)(textHeight + imageHeight);
-							int imageameSize = (int)Math.Round(imagePercentage*(bounds.Height - internalMargin));
-							int textameSize = bounds.Height - internalMargin - imageameSize;
-							imageBounds = new Rectangle(bounds.Left, bounds.Top, bounds.Width, imageameSize);
+							int imageBoundsHeight = (int)Math.Round(imagePercentage*(bounds.Height - internalMargin));
+							int textBoundsHeight = bounds.Height - internalMargin - imageBoundsHeight;
+							imageBounds = new Rectangle(bounds.Left, bounds.Top, bounds.Width, imageBoundsHeight);
 							textBounds = new Rectangle(bounds.Left, imageBounds.Bottom + internalMargin,
-								bounds.Width, textameSize);
+								bounds.Width, textBoundsHeight);
 						}
 						break;
 

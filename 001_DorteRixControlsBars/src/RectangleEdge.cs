@@ -15,7 +15,7 @@ namespace DorteRix.Controls.Bars
 		{
 			// Any Position other than the four sides, such as None, falls through and gives
 			// UndefinedSide (-1).
-			int side = -1;
+			int side = UndefinedSide;
 			switch(subItemPosition)
 			{
 				case Position.Top :		
@@ -36,7 +36,7 @@ namespace DorteRix.Controls.Bars
 
 		public static int SubItemPositionToOppositeSide(Position subItemPosition)
 		{
-			int side = -1;
+			int side = UndefinedSide;
 			switch(subItemPosition)
 			{
 				case Position.Top :		

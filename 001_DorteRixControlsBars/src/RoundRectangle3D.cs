@@ -107,7 +107,7 @@ namespace DorteRix.Controls.Bars
       pRect = new Rectangle(nX - nBorderWidth / 2, nY - nBorderWidth / 2, nWidth + nBorderWidth, nHeight + nBorderWidth);
       // Opacity scales the colour's own alpha over 0..255, e.g. opacity 128 on alpha 255 gives
       // 128. Values outside 0..255 make FromArgb throw.
-      Color vA = Color.FromArgb(nOpacity * nColor.A / 255, nColor);
+      Color vColor = Color.FromArgb(nOpacity * nColor.A / 255, nColor);
       Color vGradientCol = Color.FromArgb(nOpacity * nGradientColor.A / 255, nGradientColor);
 
       // A zero width or height leaves every path and pen null, so Draw paints nothing and
@@ -198,10 +198,10 @@ namespace DorteRix.Controls.Bars
             int vBackgroundOffset = 0;
 
             // The inset fill gets its own half-side cap; the cast truncates, e.g. width 9 gives 4.
-            if (vBackgroundRoundingTopLeft > Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F)) vBackgroundRoundingTopLeft = (int)Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F);
-            if (vBackgroundRoundingTopRight > Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F)) vBackgroundRoundingTopRight = (int)Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F);
-            if (vBackgroundRoundingBottomLeft > Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F)) vBackgroundRoundingBottomLeft = (int)Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F);
-            if (vBackgroundRoundingBottomRight > Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F)) vBackgroundRoundingBottomRight = (int)Math.Min((float)vBackgroundWidth / 2.0F, (float)vBackgroundHeight / 2.0F);
+            if (vBackgroundRoundingTopLeft > Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F)) vBackgroundRoundingTopLeft = (int)Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F);
+            if (vBackgroundRoundingTopRight > Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F)) vBackgroundRoundingTopRight = (int)Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F);
+            if (vBackgroundRoundingBottomLeft > Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F)) vBackgroundRoundingBottomLeft = (int)Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F);
+            if (vBackgroundRoundingBottomRight > Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F)) vBackgroundRoundingBottomRight = (int)Math.Min(vBackgroundWidth / 2.0F, vBackgroundHeight / 2.0F);
 
             // The outline starts at the bottom of the left side and runs clockwise, with an arc
             // only where the radius is positive.
@@ -220,13 +220,13 @@ namespace DorteRix.Controls.Bars
               // The fade rectangle is widened by one pixel each way so GDI+ does not wrap the
               // gradient at the fill's outer edge.
               Rectangle vFadeRect = new Rectangle(nGradientX - 1, nGradientY - 1, nGradientWidth + 2, nGradientHeight + 2);
-              LinearGradientBrush vFadedBrush = new LinearGradientBrush(vFadeRect, vA, vGradientCol, GetFadeAngle(nGradientDirection), false);
+              LinearGradientBrush vFadedBrush = new LinearGradientBrush(vFadeRect, vColor, vGradientCol, GetFadeAngle(nGradientDirection), false);
               vFadedBrush.Blend = GenerateBlend(GetFadeLocation(nGradientEndLocation), GetFadeGradient(nFadeGradient));
               pBackgroundBrush = vFadedBrush;
             }
             else
             {
-              pBackgroundBrush = new SolidBrush(vA);
+              pBackgroundBrush = new SolidBrush(vColor);
             }
           }
         }
@@ -269,7 +269,7 @@ namespace DorteRix.Controls.Bars
 
         // This is integer division before the float conversion, e.g. radii 5,5,5,6 average to 5.
         float vRoundAverage = (nRoundingTopRight + nRoundingTopLeft + nRoundingBottomRight + nRoundingBottomLeft) / 4;
-        float vRoundScale = (float)vRoundAverage / (nWidth + nHeight + nBorderWidth);
+        float vRoundScale = vRoundAverage / (nWidth + nHeight + nBorderWidth);
         float vBorderScale = (float)nBorderWidth / (nWidth + nHeight + nBorderWidth);
         float vAmbient = (float)0.65;
         float vIntensity = (float)1.35;
@@ -541,11 +541,11 @@ namespace DorteRix.Controls.Bars
         // chosen so the divisor is never zero.
         if ((vBlend.Positions[vEdge] <= nCentre && nCentre != 0) || nCentre == 1)
         {
-          vBlend.Factors[vEdge] = 1.0F - (float)1 / ((float)nCentre * (float)nCentre) * (vBlend.Positions[vEdge] - nCentre) * (vBlend.Positions[vEdge] - nCentre);
+          vBlend.Factors[vEdge] = 1.0F - (float)1 / (nCentre * nCentre) * (vBlend.Positions[vEdge] - nCentre) * (vBlend.Positions[vEdge] - nCentre);
         }
         else
         {
-          vBlend.Factors[vEdge] = 1.0F - (float)1 / ((float)(1 - nCentre) * (float)(1 - nCentre)) * (vBlend.Positions[vEdge] - nCentre) * (vBlend.Positions[vEdge] - nCentre);
+          vBlend.Factors[vEdge] = 1.0F - (float)1 / ((1 - nCentre) * (1 - nCentre)) * (vBlend.Positions[vEdge] - nCentre) * (vBlend.Positions[vEdge] - nCentre);
         }
       }
 
