@@ -26,7 +26,7 @@ namespace DorteRix.Controls.Bars
         internal const int DefaultWidth = 200;
         private const string TipCollapseDefault = "Minimize the Navigation Pane";
         private const string TipExpandDefault = "Expand the Navigation Pane";
-        private const string TipMenuDefaultDefault = "Configure buttons";
+        private const string TipMenuButtonDefault = "Configure buttons";
 
         internal const int MenuButtonWidth = 20;
         internal const int ImageDimension = 16;
@@ -52,12 +52,12 @@ namespace DorteRix.Controls.Bars
 
         private string pTipCollapse = TipCollapseDefault;
         private string pTipExpand = TipExpandDefault;
-        private string pTipMenuButton = TipMenuDefaultDefault;
+        private string pTipMenuButton = TipMenuButtonDefault;
 
         private bool pHasMenu = true;
         private bool pCollapsible = true;
         private bool pCollapsed = false;
-        private bool pLoadConfiguration = false;
+        private bool pPersistConfiguration = false;
         private bool pShowCollapsedPanelWhenClicked = true;
 
         private Color pColor = Color.FromArgb(173, 209, 255);
@@ -253,7 +253,7 @@ namespace DorteRix.Controls.Bars
             set
             {
                 pStyle = value;
-                pSideBarVisualiser = SideBarVisualiserManager.CreateSideBarVisualise(pStyle);
+                pSideBarVisualiser = SideBarVisualiserManager.CreateSideBarVisualiser(pStyle);
                 PerformLayout();
             }
         }
@@ -364,7 +364,7 @@ namespace DorteRix.Controls.Bars
         [Category("Appearance")]
         [StyleProperty]
         [Browsable(true)]
-        [DefaultValue(TipMenuDefaultDefault)]
+        [DefaultValue(TipMenuButtonDefault)]
         public string TipMenuButton
         {
             get { return pTipMenuButton; }
@@ -471,8 +471,8 @@ namespace DorteRix.Controls.Bars
         [Category("Behavior")]
         public bool PersistConfiguration
         {
-            get { return pLoadConfiguration; }
-            set { pLoadConfiguration = value; }
+            get { return pPersistConfiguration; }
+            set { pPersistConfiguration = value; }
         }
 
         /// <summary>
@@ -1619,8 +1619,8 @@ namespace DorteRix.Controls.Bars
         private void LayoutCollapsedPanelPane()
         {
             ControlSurfaceItemColor itemColor = new ControlSurfaceItemColor(ButtonForeColor, ButtonHotTrackForeColor, ButtonPressedForeColor, ButtonCheckedForeColor, ControlSurfaceState.Cold);
-            ControlSurfaceItemColor footerButtonColor = new ControlSurfaceItemColor(Color, ButtonHotTrackBackColor, ButtonPressedBackColor, ButtonCheckedBackColor, ControlSurfaceState.Cold);
-            SideBarCollapsedPanel collapsedPane = new SideBarCollapsedPanel(this, pPanelBounds, itemColor, footerButtonColor);
+            ControlSurfaceItemColor backColor = new ControlSurfaceItemColor(Color, ButtonHotTrackBackColor, ButtonPressedBackColor, ButtonCheckedBackColor, ControlSurfaceState.Cold);
+            SideBarCollapsedPanel collapsedPane = new SideBarCollapsedPanel(this, pPanelBounds, itemColor, backColor);
             // The pane is inserted at index 1, right after the collapse/expand button, and not
             // appended. This keeps the index assumptions for focus and ordering that other code
             // relies on.
@@ -1642,8 +1642,8 @@ namespace DorteRix.Controls.Bars
             }
 
             ControlSurfaceItemColor itemColor = new ControlSurfaceItemColor(item.ButtonForeColor, ButtonHotTrackForeColor, ButtonPressedForeColor, ButtonCheckedForeColor, currentState);
-            ControlSurfaceItemColor footerButtonColor = new ControlSurfaceItemColor(item.ButtonBackColor, ButtonHotTrackBackColor, ButtonPressedBackColor, ButtonCheckedBackColor, currentState);
-            SideBarButton button = new SideBarButtonCollapsed(this, item, buttonBounds, imageBounds, itemColor, footerButtonColor);
+            ControlSurfaceItemColor backColor = new ControlSurfaceItemColor(item.ButtonBackColor, ButtonHotTrackBackColor, ButtonPressedBackColor, ButtonCheckedBackColor, currentState);
+            SideBarButton button = new SideBarButtonCollapsed(this, item, buttonBounds, imageBounds, itemColor, backColor);
             item.AddGraphicsItem(button);
             GraphicsItems.Add(button);
         }
@@ -1657,11 +1657,11 @@ namespace DorteRix.Controls.Bars
         private void LayoutButtonExpanded(Rectangle buttonBounds, SideBarItem item, ControlSurfaceState currentState)
         {
             //draw buttons
-            Rectangle imageBounds, textBounds;
+            Rectangle textBounds, imageBounds;
             ControlSurfaceItemColor itemColor = new ControlSurfaceItemColor(item.ButtonForeColor, ButtonHotTrackForeColor, ButtonPressedForeColor, ButtonCheckedForeColor, currentState);
-            ControlSurfaceItemColor footerButtonColor = new ControlSurfaceItemColor(item.ButtonBackColor, ButtonHotTrackBackColor, ButtonPressedBackColor, ButtonCheckedBackColor, currentState);
-            SideBarButtonExpanded.LayoutButton(buttonBounds, this, item, out imageBounds, out textBounds);
-            SideBarButton button = new SideBarButtonExpanded(this, item, buttonBounds, imageBounds, textBounds, itemColor, footerButtonColor);
+            ControlSurfaceItemColor backColor = new ControlSurfaceItemColor(item.ButtonBackColor, ButtonHotTrackBackColor, ButtonPressedBackColor, ButtonCheckedBackColor, currentState);
+            SideBarButtonExpanded.LayoutButton(buttonBounds, this, item, out textBounds, out imageBounds);
+            SideBarButton button = new SideBarButtonExpanded(this, item, buttonBounds, textBounds, imageBounds, itemColor, backColor);
             item.AddGraphicsItem(button);
             GraphicsItems.Add(button);
         }
@@ -2535,7 +2535,7 @@ namespace DorteRix.Controls.Bars
         {
             if (!DesignMode && (SelectedItem == item) && item.Visible == false)
             {
-                SelectEnabledItem((SideBarItem) item);
+                SelectEnabledItem(item);
             }
 
             base.OnItemVisible(item);

@@ -7,16 +7,16 @@ namespace DorteRix.Controls.Bars
   internal class SideBarCollapseExpandButton : GraphicsItemBase, IClickOperation, IControlSurfaceItemContainer
   {
     private Orientation pOrientation;
-    private ControlSurfaceItemColor pBrush;
+    private ControlSurfaceItemColor pColor;
 
     /// <summary>
     /// The arrow points the way the bar will move, and this is mirrored for a right-docked bar. It
     /// is fixed when the button is built, so the button must be rebuilt after a collapse or dock
     /// change.
     /// </summary>
-    public SideBarCollapseExpandButton(SideBar sideBar, BarItem item, Rectangle bounds, ControlSurfaceItemColor brush) : base (sideBar, item, bounds)
+    public SideBarCollapseExpandButton(SideBar sideBar, BarItem item, Rectangle bounds, ControlSurfaceItemColor color) : base (sideBar, item, bounds)
     {
-      pBrush = brush;
+      pColor = color;
 
       if (sideBar.Dock == DockStyle.Right)
       {
@@ -86,7 +86,7 @@ namespace DorteRix.Controls.Bars
     {
       get
       {
-        return new ControlSurfaceItemColor[] { pBrush };
+        return new ControlSurfaceItemColor[] { pColor };
       }
     }
 
@@ -98,7 +98,7 @@ namespace DorteRix.Controls.Bars
       // the bar asks for focus cues.
       if (clipRectangle.IntersectsWith(Bounds))
       {
-        vSideBar.SideBarVisualiser.PaintExpandCollapseButton(vSideBar, graphics, Bounds, pBrush, pOrientation);
+        vSideBar.SideBarVisualiser.PaintExpandCollapseButton(vSideBar, graphics, Bounds, pColor, pOrientation);
 
         if (vSideBar.ShowFocus && Focused)
         {

@@ -34,7 +34,7 @@ namespace DorteRix.Controls.Bars
         {
             base.InitializeNewComponent(defaultValues);
             // New side bars start 200 pixels wide and docked left.
-            PropertyUtilities.SetDesignTimePropertyValue(pSideBar, "Width", 200);
+            PropertyUtilities.SetDesignTimePropertyValue(pSideBar, "Width", SideBar.DefaultWidth);
             PropertyUtilities.SetDesignTimePropertyValue(pSideBar, "Dock", DockStyle.Left);
         }
 

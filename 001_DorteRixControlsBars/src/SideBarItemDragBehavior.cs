@@ -214,8 +214,7 @@ namespace DorteRix.Controls.Bars
             if (pSideBar.VisibleItems.Count > pSideBar.ActualNumberOfStackButtons)
             {
                 IGraphicsItem graphicsItem = pSideBar.VisibleItems[pSideBar.ActualNumberOfStackButtons].GraphicsItems[0];
-                Rectangle bounds = graphicsItem.Bounds;
-                tempSize = new Size(bounds.Width, graphicsItem.Bounds.Height);
+                tempSize = graphicsItem.Bounds.Size;
             }
 
             return tempSize;
@@ -232,8 +231,7 @@ namespace DorteRix.Controls.Bars
             if (pSideBar.VisibleItems.Count > 0 && pSideBar.ActualNumberOfStackButtons > 0)
             {
                 IGraphicsItem graphicsItem = pSideBar.VisibleItems[0].GraphicsItems[0];
-                Rectangle bounds = graphicsItem.Bounds;
-                tempSize = new Size(bounds.Width, graphicsItem.Bounds.Height);
+                tempSize = graphicsItem.Bounds.Size;
             }
 
             return tempSize;

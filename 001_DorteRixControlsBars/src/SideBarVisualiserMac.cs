@@ -32,9 +32,9 @@ namespace DorteRix.Controls.Bars
             if (color.CurrentOpacity > 0)
             {
                 graphics.SmoothingMode = SmoothingMode.None;
-                Color topColor = Color.FromArgb(color.CurrentOpacity, color.CurrentColor);
-                Color bottomColor = Color.FromArgb(color.CurrentOpacity, Color.White);
-                Brush brush = PredefinedBrushes.GetOutlook2007Brush(bottomColor, topColor, bounds);
+                Color bottomColor = Color.FromArgb(color.CurrentOpacity, color.CurrentColor);
+                Color topColor = Color.FromArgb(color.CurrentOpacity, Color.White);
+                Brush brush = PredefinedBrushes.GetOutlook2007Brush(topColor, bottomColor, bounds);
                 graphics.FillRectangle(brush, bounds);
                 brush.Dispose();
             }

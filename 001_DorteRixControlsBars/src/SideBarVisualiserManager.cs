@@ -3,7 +3,7 @@ namespace DorteRix.Controls.Bars {
     /// <summary>
     /// Returns null for any style without a case here, so callers must handle a null visualiser.
     /// </summary>
-    public static ISideBarVisualiser CreateSideBarVisualise(SideBarStyle style) {
+    public static ISideBarVisualiser CreateSideBarVisualiser(SideBarStyle style) {
       ISideBarVisualiser visualiser = null;
       switch(style) {
       case SideBarStyle.Flat:

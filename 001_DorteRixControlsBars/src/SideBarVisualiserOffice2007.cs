@@ -45,11 +45,11 @@ namespace DorteRix.Controls.Bars {
                 // setting stays on the Graphics for later drawing.
                 graphics.SmoothingMode = SmoothingMode.None;
 
-                Color col3 = color.CurrentColor;
+                Color fillColor = color.CurrentColor;
                 // The white end carries the animated opacity, so the gradient fades in and out
                 // with the hover state.
-                Color col4 = Color.FromArgb(color.CurrentOpacity, Color.White);
-                Brush brush = PredefinedBrushes.GetOutlook2007Brush(col4, col3, bounds);
+                Color highlightColor = Color.FromArgb(color.CurrentOpacity, Color.White);
+                Brush brush = PredefinedBrushes.GetOutlook2007Brush(highlightColor, fillColor, bounds);
                 graphics.FillRectangle(brush, bounds);
                 brush.Dispose();
             }
@@ -160,11 +160,11 @@ namespace DorteRix.Controls.Bars {
         /// <param name="graphics">The graphics.</param>
         /// <param name="bounds">The bounds.</param>
         public void PaintMenuButtonGlyph(SideBar sideBar, Graphics graphics, Rectangle bounds) {
-            Color textColor = ColorManagement.ModifyIntensity(sideBar.Color, .5f);
+            Color glyphColor = ColorManagement.ModifyIntensity(sideBar.Color, .5f);
 
             graphics.SmoothingMode = SmoothingMode.AntiAlias;
             // An empty size is passed on, so the arrow-head size is left to DrawArrowHead.
-            DrawingUtilities.DrawArrowHead(graphics, bounds, textColor, Position.Bottom, Size.Empty);
+            DrawingUtilities.DrawArrowHead(graphics, bounds, glyphColor, Position.Bottom, Size.Empty);
         }
 
         #endregion
