@@ -1958,9 +1958,9 @@ namespace DorteRix.Controls.Bars
                         e.Graphics.FillRectangle(Brushes.Red, new Rectangle(0, 0, Width - 1, Height - 1));
                 }
 			}
-			catch (Exception g)
+			catch (Exception ex)
 			{
-				ExceptionHandler.Process(g);
+				ExceptionHandler.Process(ex);
 			}
 			base.OnPaint (e);
 		}

@@ -1202,10 +1202,10 @@ namespace DorteRix.Controls.Bars
 				// animation still has steps left.
 				if( this.pContainsMouse == true || this.pContainsFocus == true )
 				{
-					if( this.pCurrentHotTrackStep < 18 )
+					if( this.pCurrentHotTrackStep < TaskBarConstants.NumberOfHotTrackAnimationSteps )
 					{
 						this.pCurrentHotTrackStep++;
-						if( this.pCurrentHotTrackStep < 18 )
+						if( this.pCurrentHotTrackStep < TaskBarConstants.NumberOfHotTrackAnimationSteps )
 						{
 							stopTimer = false;
 						}
@@ -1587,10 +1587,10 @@ namespace DorteRix.Controls.Bars
 			{
 				if(currentHotTrackStep > 0)
 				{
-					if( DrawingUtilities.Visible(this.HotTrackTitleForeColor) ) { this.pCurrentTitleForeColor = AnimationEffects.GetTransitionColor(this.TitleForeColor, this.HotTrackTitleForeColor, currentHotTrackStep, 18); }
-					if( DrawingUtilities.Visible(this.HotTrackTitleBackColor) ) { this.pCurrentTitleBackColor = AnimationEffects.GetTransitionColor(this.TitleBackColor, this.HotTrackTitleBackColor, currentHotTrackStep, 18); }
-					if( DrawingUtilities.Visible(this.HotTrackBackColor) ) { this.pCurrentBackColor = AnimationEffects.GetTransitionColor(this.BackColor, this.HotTrackBackColor, currentHotTrackStep, 18); }
-					this.pCurrentWatermarkOpacity = AnimationEffects.GetTransitionOpacity(this.WatermarkOpacity, this.WatermarkHotOpacity, currentHotTrackStep, 18);
+					if( DrawingUtilities.Visible(this.HotTrackTitleForeColor) ) { this.pCurrentTitleForeColor = AnimationEffects.GetTransitionColor(this.TitleForeColor, this.HotTrackTitleForeColor, currentHotTrackStep, TaskBarConstants.NumberOfHotTrackAnimationSteps); }
+					if( DrawingUtilities.Visible(this.HotTrackTitleBackColor) ) { this.pCurrentTitleBackColor = AnimationEffects.GetTransitionColor(this.TitleBackColor, this.HotTrackTitleBackColor, currentHotTrackStep, TaskBarConstants.NumberOfHotTrackAnimationSteps); }
+					if( DrawingUtilities.Visible(this.HotTrackBackColor) ) { this.pCurrentBackColor = AnimationEffects.GetTransitionColor(this.BackColor, this.HotTrackBackColor, currentHotTrackStep, TaskBarConstants.NumberOfHotTrackAnimationSteps); }
+					this.pCurrentWatermarkOpacity = AnimationEffects.GetTransitionOpacity(this.WatermarkOpacity, this.WatermarkHotOpacity, currentHotTrackStep, TaskBarConstants.NumberOfHotTrackAnimationSteps);
 				}
 			}
 			else if( this.pContainsMouse || this.pContainsFocus )

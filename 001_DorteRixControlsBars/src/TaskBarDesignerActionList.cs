@@ -89,7 +89,7 @@ namespace DorteRix.Controls.Bars
       }
 
       public TaskBarDesignerActionList(TaskBarDesigner taskBarDesigner, TaskBar taskBar)
-         : base((IComponent) taskBar)
+         : base(taskBar)
       {
          this.pTaskBar = taskBar;
          this.pTaskBarDesigner = taskBarDesigner;

@@ -29,13 +29,13 @@ namespace DorteRix.Controls.Bars
             pOffset = new Size(pDraggedItem.GraphicsItems[0].Bounds.Left - mouseLocation.X, pDraggedItem.GraphicsItems[0].Bounds.Top - mouseLocation.Y);
 
             // Determine text bounds for dragging
+            int maxImageWidth;
             int maxTextWidth;
-            int maxCaptionWidth;
-            TaskBarLayoutManager.GetMaximumItemWidths(pTaskBar, out maxTextWidth, out maxCaptionWidth);
+            TaskBarLayoutManager.GetMaximumItemWidths(pTaskBar, out maxImageWidth, out maxTextWidth);
 
             // Lays out the item on its own at zero position; Paint shifts these bounds to the
             // cursor each frame.
-            TaskBarLayoutManager.LayoutTaskBarItem(pTaskBar, pDraggedItem, maxTextWidth, maxCaptionWidth, 0, out pImageBounds, out pTextBounds);
+            TaskBarLayoutManager.LayoutTaskBarItem(pTaskBar, pDraggedItem, maxImageWidth, maxTextWidth, 0, out pImageBounds, out pTextBounds);
         }
 
         public void Update(Point mouseLocation)
@@ -59,12 +59,11 @@ namespace DorteRix.Controls.Bars
             int y = 0;
 
             // Determine text bounds we want for the selected item
-            Point pLocation = new Point();
-            pLocation = pTaskBar.PointToClient(Cursor.Position);
+            Point cursorLocation = pTaskBar.PointToClient(Cursor.Position);
             Rectangle tagDragTextBounds = pTextBounds;
-            tagDragTextBounds.Offset(pLocation.X + pOffset.Width, pLocation.Y + pOffset.Height);
+            tagDragTextBounds.Offset(cursorLocation.X + pOffset.Width, cursorLocation.Y + pOffset.Height);
             Rectangle tagDragImageBounds = pImageBounds;
-            tagDragImageBounds.Offset(pLocation.X + pOffset.Width, pLocation.Y + pOffset.Height);
+            tagDragImageBounds.Offset(cursorLocation.X + pOffset.Width, cursorLocation.Y + pOffset.Height);
 
             // The drop line sits 4 pixels above the first item, 4 below the last visible one, or
             // halfway between the two neighbours; e.g. bottoms at 40 and tops at 50 give y 45.

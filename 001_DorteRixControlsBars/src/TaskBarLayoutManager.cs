@@ -70,10 +70,10 @@ namespace DorteRix.Controls.Bars
 						// Setup
 						item.ClearGraphicsItems();
 
-						Color foreColor = DrawingUtilities.Visible(taskBar.HotTrackForeColor) ? taskBar.HotTrackForeColor : taskBar.ForeColor;
-						Color backColor = DrawingUtilities.Visible(taskBar.PressedForeColor) ? taskBar.PressedForeColor : taskBar.ForeColor;
+						Color hotColor = DrawingUtilities.Visible(taskBar.HotTrackForeColor) ? taskBar.HotTrackForeColor : taskBar.ForeColor;
+						Color pressedColor = DrawingUtilities.Visible(taskBar.PressedForeColor) ? taskBar.PressedForeColor : taskBar.ForeColor;
 
-						ControlSurfaceItemColor color = new ControlSurfaceItemColor(item.ForeColor, foreColor, backColor, backColor, ControlSurfaceState.Cold);
+						ControlSurfaceItemColor color = new ControlSurfaceItemColor(item.ForeColor, hotColor, pressedColor, pressedColor, ControlSurfaceState.Cold);
 
 						// Create the item
 						TaskBarItemGraphic taskBarItem = new TaskBarItemGraphic(taskBar, item, Rectangle.Union(imageBounds, textBounds), imageBounds, textBounds, color);

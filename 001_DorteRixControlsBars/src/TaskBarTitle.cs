@@ -101,10 +101,10 @@ namespace DorteRix.Controls.Bars
         {
             int gap = 4;
             int radius = 6;
-            int expansionHorizontalOffset = 16;
+            int buttonDimension = 16;
 
             TaskBarLayoutUtilities.LayoutPanelHeadingItems(bound, graphics, taskBar, gap, radius,
-                                                           expansionHorizontalOffset, this);
+                                                           buttonDimension, this);
 
             pTitleBarGradientBrushBounds = Bounds;
             // The gradient brush area is made 1 pixel larger on every side so the fill's edge

@@ -30,13 +30,13 @@ namespace DorteRix.Controls.Bars
         /// <returns>The size of the title bar header.</returns>
         public Size PerformLayout(Rectangle bound, Graphics graphics, TaskBar taskBar)
         {
-            int heightPadding = 5;
-            int verticalTextPadding = 10;
-            int basicHeight = 16;
+            int leftTitleGutter = 5;
+            int rounding = 10;
+            int buttonDimension = 16;
 
             TaskBarLayoutUtilities.LayoutPanelHeadingItems(bound, graphics, taskBar,
-                                                           heightPadding, verticalTextPadding,
-                                                           basicHeight, this);
+                                                           leftTitleGutter, rounding,
+                                                           buttonDimension, this);
 
             // The gradient rectangle is one pixel larger on each side than the title, so the
             // gradient covers the whole path with no band at its edge.
@@ -47,8 +47,8 @@ namespace DorteRix.Controls.Bars
             // The outline path is one pixel inside the bounds so that half of the 2-pixel border
             // pen stays inside the title.
             borderBounds.Inflate(-1, -1);
-            // The corner radius uses verticalTextPadding, so it is 10.
-            pTitleBarPath = DrawingUtilities.RoundedRectangle(false, borderBounds, verticalTextPadding);
+            // The corner radius uses rounding, so it is 10.
+            pTitleBarPath = DrawingUtilities.RoundedRectangle(false, borderBounds, rounding);
 
             // The three extra pixels are height below the drawn path.
             return TaskBarLayoutUtilities.CalculateTitleHeight(this) + new Size(0, 3); // add a little extra room for a bit more fun in the title

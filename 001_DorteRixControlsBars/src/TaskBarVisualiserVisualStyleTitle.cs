@@ -21,17 +21,17 @@ namespace DorteRix.Controls.Bars
         /// <returns>The size of the title bar header.</returns>
         public Size PerformLayout(Rectangle bound, Graphics graphics, TaskBar taskBar)
         {
-            // Padding and base height for the visual-style title; other title visualisers pass
-            // different values to the same layout helper.
-            int heightPadding = 2;
-            int verticalTextPadding = 3;
-            int basicHeight = 20;
+            // Margin, rounding and button size for the visual-style title; other title visualisers
+            // pass different values to the same layout helper.
+            int leftTitleGutter = 2;
+            int rounding = 3;
+            int buttonDimension = 20;
 
             // Sets this.Bounds and the heading item positions, which the returned height and Draw
             // both read, so this must run before Draw.
             TaskBarLayoutUtilities.LayoutPanelHeadingItems(bound, graphics, taskBar,
-                                                           heightPadding, verticalTextPadding,
-                                                           basicHeight, this);
+                                                           leftTitleGutter, rounding,
+                                                           buttonDimension, this);
 
             // The returned height comes from the layout just done, not from the bound that was
             // passed in.

@@ -12,19 +12,19 @@ namespace DorteRix.Controls.Bars
 	{	
 		public Size PerformLayout(Rectangle bound, Graphics graphics, TaskBar taskBar)
 		{
-			// Leaves a 5 pixel gap before the first heading item, none after the last, and 16
-			// pixels between items.
-			int leftMargin = 5;
-			int rightMargin = 0;
-			int interItemGap = 16;
+			// Leaves a 5 pixel margin around the heading items, no rounding, and a 16 pixel
+			// expand/collapse button.
+			int leftTitleGutter = 5;
+			int topTitleGutter = 0;
+			int buttonDimension = 16;
 
 			TaskBarLayoutUtilities.LayoutPanelHeadingItems(
 				bound,
 				graphics,
 				taskBar,
-				leftMargin,
-				rightMargin,
-				interItemGap,
+				leftTitleGutter,
+				topTitleGutter,
+				buttonDimension,
 				this
 				);
 

@@ -58,7 +58,7 @@ namespace DorteRix.Controls.Bars
                visualisers = new ITaskBarVisualiser[]
                   {
                      new TaskBarVisualiserWindowsTitle(),
-                     new TaskBarVisualiserWindowsdBody()
+                     new TaskBarVisualiserWindowsBody()
                   };
                break;
             case TaskBarStyle.WindowsXP:

@@ -32,8 +32,8 @@ namespace DorteRix.Controls.Bars
       {
          this.pMouseDown = true;
          this.pStartDrag = mouseLoc;
-         WatermarkMoveGlyph resizeG = g as WatermarkMoveGlyph;
-         if (resizeG != null)
+         WatermarkMoveGlyph moveGlyph = g as WatermarkMoveGlyph;
+         if (moveGlyph != null)
          {
             this.pGlyphVisible.Visible = false;
             // The starting rectangle is captured once so every move offsets from it rather than
@@ -52,8 +52,8 @@ namespace DorteRix.Controls.Bars
             // Records the move as one change from the rectangle captured at mouse down to the last
             // dragged one.
             this.pRectangleProperty.SetWatermarkBounds(this.pOriginalWatermarkRectangle, this.pNewWatermarkRectangle);
-            WatermarkMoveGlyph resizeG = g as WatermarkMoveGlyph;
-            if (resizeG != null)
+            WatermarkMoveGlyph moveGlyph = g as WatermarkMoveGlyph;
+            if (moveGlyph != null)
             {
                this.pGlyphVisible.Visible = true;
             }

@@ -89,7 +89,7 @@ namespace DorteRix.Controls.Bars
                 // the glyph has a custom cursor pending removal
                 else if (! pGlyphVisible.Visible && pGlyphVisible.CurrentGlyph == this)
                 {
-                    cursor = (Cursor)pGlyphVisible.CurrentGlyphCursor;
+                    cursor = pGlyphVisible.CurrentGlyphCursor;
                 }
                 else if (this.Bounds.Contains(p))
                 {

@@ -55,7 +55,7 @@ namespace DorteRix.Controls.Bars
             }
         }
 
-        #region Exterior Field
+        #region Public Methods
 
         /// <summary>
         /// Also tracks whether the mouse is over the glyph, and invalidates the adorner only when
@@ -226,7 +226,7 @@ namespace DorteRix.Controls.Bars
 
         #endregion
 
-        #region Interior Field
+        #region Private Methods
 
         /// <summary>
         /// Rebuilds every handle rectangle as a side effect, so reading Bounds also refreshes them

@@ -3,7 +3,7 @@ using System.Drawing.Drawing2D;
 
 namespace DorteRix.Controls.Bars
 {
-	internal class TaskBarVisualiserWindowsdBody : ITaskBarVisualiser
+	internal class TaskBarVisualiserWindowsBody : ITaskBarVisualiser
 	{
 		public Size PerformLayout(Rectangle bounds, Graphics graphics, TaskBar commandPanel)
 		{
@@ -21,8 +21,8 @@ namespace DorteRix.Controls.Bars
 			titleBackColor = Color.FromArgb(opacity * titleBackColor.A / 255, titleBackColor);
 			
 			Brush bBackBrush = new SolidBrush(backColor);
-			Pen		pBorder  = new Pen(titleBackColor, 2.0f);
-            pBorder.EndCap = LineCap.Square;
+			Pen		borderPen  = new Pen(titleBackColor, 2.0f);
+            borderPen.EndCap = LineCap.Square;
 
 			// Turn off smoothing
 			graphics.SmoothingMode = SmoothingMode.None;
@@ -34,10 +34,10 @@ namespace DorteRix.Controls.Bars
 			// border stays inside the filled area.
 			Rectangle rBounds = new Rectangle(bounds.Left+1, bounds.Top, bounds.Width-1, bounds.Height);
 
-			DrawingUtilities.DrawThreeSidesOfRectangle(graphics, pBorder, rBounds, 1);
+			DrawingUtilities.DrawThreeSidesOfRectangle(graphics, borderPen, rBounds, 1);
 
 			// Clean up
-			pBorder.Dispose();
+			borderPen.Dispose();
 			bBackBrush.Dispose();
 		}
 
