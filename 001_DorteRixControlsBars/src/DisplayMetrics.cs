@@ -27,7 +27,7 @@ namespace DorteRix.Controls.Bars {
     /// <summary>
     /// Points, 1/72 inch, to pixels, truncated, e.g. 12 pt at 96 DPI gives 16.
     /// </summary>
-    public static int PixelsFromFronSize(double nSize) {
+    public static int PixelsFromFontSize(double nSize) {
       return (int)(nSize * pPixelsPerInch / 72.0);
     }
   }

@@ -1269,7 +1269,7 @@ namespace DorteRix.Controls.Bars
                     nTextSize = SizeF.Empty;
                     // With no title an 8-point height is still computed, but nTextOffset stays 0
                     // below, so it does not affect the margins.
-                    nTextHeight = DisplayMetrics.PixelsFromFronSize(8.0);
+                    nTextHeight = DisplayMetrics.PixelsFromFontSize(8.0);
                 }
 
 				nGraphics.Dispose();
