@@ -42,6 +42,13 @@ Public Class ExportTests
                 Assert.Equal(New String(,) {{"Name", "Age"}, {"Ann", "31"}, {"Bob", "42"}, {"Cleo", "27"}}, ReadCells(Xlsx))
 
                 dlg = ClickOpening(Of ExportData)(frm.biExportSheet)
+                ' The version buttons change only the name's own extension, in any case.
+                dlg.txtFilenameXls.Text = "/data/a.xlsx.d/REPORT.XLSX"
+                dlg.radXlVersionOld.Checked = True
+                Assert.Equal("/data/a.xlsx.d/REPORT.xls", dlg.txtFilenameXls.Text)
+                dlg.txtFilenameXls.Text = "/data/a.xls.d/REPORT.XLS"
+                dlg.radXlVersionNew.Checked = True
+                Assert.Equal("/data/a.xls.d/REPORT.xlsx", dlg.txtFilenameXls.Text)
                 dlg.txtFilenameXls.Text = Xlsx
                 dlg.radXlVersionOld.Checked = True
                 Assert.Equal(Xls, dlg.txtFilenameXls.Text)

@@ -66,7 +66,7 @@ Friend Class ExportData
         If radXlVersionOld.Checked = True Then
             ' For example, "report.xlsx" becomes "report.xls".
             If txtFilenameXls.Text.ToLower.Trim.EndsWith(".xlsx") = True Then
-                txtFilenameXls.Text = txtFilenameXls.Text.Trim.Replace(".xlsx", ".xls")
+                txtFilenameXls.Text = txtFilenameXls.Text.Trim.Substring(0, txtFilenameXls.Text.Trim.Length - 5) & ".xls"
             End If
         End If
     End Sub
@@ -76,7 +76,7 @@ Friend Class ExportData
             ' A name already ending ".xlsx" fails this check, so "report.xls" becomes
             ' "report.xlsx" only once.
             If txtFilenameXls.Text.ToLower.Trim.EndsWith(".xls") = True Then
-                txtFilenameXls.Text = txtFilenameXls.Text.Trim.Replace(".xls", ".xlsx")
+                txtFilenameXls.Text = txtFilenameXls.Text.Trim.Substring(0, txtFilenameXls.Text.Trim.Length - 4) & ".xlsx"
             End If
         End If
     End Sub
