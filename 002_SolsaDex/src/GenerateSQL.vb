@@ -64,7 +64,7 @@ Friend Class GenerateSQL
    End Sub
 
    Private Sub btnSaveSQL_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveSQL.Click
-      Dim sfd As SaveFileDialog
+      Dim sfd As SaveFileDialog = Nothing
       Try
          Me.Cursor = Cursors.WaitCursor
          Application.DoEvents()
@@ -85,6 +85,7 @@ Friend Class GenerateSQL
       Catch ex As System.Exception
          ErrorBox.Show(ex, "Error Generating SQL", Nothing)
       Finally
+         If sfd IsNot Nothing Then sfd.Dispose()
          Me.Cursor = Cursors.Default
       End Try
 
