@@ -192,5 +192,26 @@ namespace DorteRix.Controls.Bars.Tests
       }
 
       #endregion
+
+      #region Background
+
+      /// <summary>
+      /// SuperPanel builds its stripes only for a visible background: a single colour counts when
+      /// its main or fade colour shows.
+      /// </summary>
+      [Fact]
+      public void SingleColorBackgroundIsVisibleOnlyWhenAColourShows()
+      {
+         Background background = new Background { Type = BackgroundType.SingleColor };
+         Assert.False(GraphicsUtilities.IsVisible(background));
+
+         background.FadeColor = Color.FromArgb(0, Color.Red);
+         Assert.False(GraphicsUtilities.IsVisible(background));
+
+         background.Color = Color.Red;
+         Assert.True(GraphicsUtilities.IsVisible(background));
+      }
+
+      #endregion
    }
 }

@@ -192,7 +192,7 @@ namespace DorteRix.Controls.Bars
 
       /// <summary>
       /// Only a SingleColor background whose main and fade colours are both empty or fully
-      /// transparent returns true. A visible SingleColor returns false, and every other type
+      /// transparent returns false. A visible SingleColor returns true, and every other type
       /// returns true.
       /// </summary>
       public static Boolean IsVisible(Background nBackground)
@@ -203,13 +203,13 @@ namespace DorteRix.Controls.Bars
             {
                if (nBackground.FadeColor == Color.Empty || nBackground.FadeColor.A == 0)
                {
-                  return true;
+                  return false;
                }
 
-               return false;
+               return true;
             }
 
-            return false;
+            return true;
          }
          else
          {
