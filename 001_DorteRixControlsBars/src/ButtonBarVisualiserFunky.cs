@@ -735,7 +735,7 @@ namespace DorteRix.Controls.Bars
 			int innerBorderPenOpacity = color.IsDepressed ? (color.CurrentOpacity / 2) : (color.CurrentOpacity / 3);
 
 			// Button bounds
-			Rectangle bounds = new Rectangle(buttonBounds.Left, this.pButtonBar.ButtonBarBounds.Top, buttonBounds.Right, this.pButtonBar.ButtonBarBounds.Bottom);
+			Rectangle bounds = Rectangle.FromLTRB(buttonBounds.Left, this.pButtonBar.ButtonBarBounds.Top, buttonBounds.Right, this.pButtonBar.ButtonBarBounds.Bottom);
 
 			// Create brushes and pens
 			backgroundBrush = this.CreateBrush(

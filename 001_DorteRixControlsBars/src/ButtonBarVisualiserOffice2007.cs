@@ -178,7 +178,7 @@ namespace DorteRix.Controls.Bars
 
 			if (pButtonBar.BackColor != Color.Transparent)
 			{
-				if (pButtonBar.Orientation == ButtonBarOrientation.Vertical)
+				if (pButtonBar.Orientation == ButtonBarOrientation.Horizontal)
 				{
 					// A dark line with a white line offset by 1 pixel gives an etched look. The
 					// end points are pulled in so the line stays clear of the edges.
@@ -306,7 +306,7 @@ namespace DorteRix.Controls.Bars
 			if (pButtonBar.ButtonBarPosition == ButtonBarPosition.Left || pButtonBar.ButtonBarPosition == ButtonBarPosition.Right)
 				brushBounds = bounds;
 			else
-				brushBounds = new Rectangle(bounds.Left, pButtonBar.ButtonBarBounds.Top, bounds.Right, pButtonBar.ButtonBarBounds.Bottom);
+				brushBounds = Rectangle.FromLTRB(bounds.Left, pButtonBar.ButtonBarBounds.Top, bounds.Right, pButtonBar.ButtonBarBounds.Bottom);
 
 			// The white highlight fades with CurrentOpacity, while the base colour is used as it
 			// is.
