@@ -237,6 +237,9 @@ Public Class FileMenuTests
         Dim Filename As String = TempName("File", ".xml")
         Try
             Using frm As DataManager = TwoSheetProject()
+                ' A folder that is not there: the error is shown, and the window stays.
+                Dim Missing As String = Path.Combine(TempName("NoSuchDir", ""), "out.xml")
+                Assert.Equal({"Error Exporting Project"}, SavingAs(Missing, Sub() ClickItem(frm.biProjectExportXML), "OK"))
                 Assert.Equal({"Save Complete"}, SavingAs(Filename, Sub() ClickItem(frm.biProjectExportXML), "No"))
             End Using
 

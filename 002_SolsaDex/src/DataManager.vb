@@ -392,7 +392,7 @@ Public Class DataManager
             If MsgBox("Project contents has been exported to XML.  Open it now?", vbQuestion + vbYesNo, "Save Complete") = vbYes Then Process.Start(strFilename)
 
         Catch ex As Exception
-            Throw ex
+            ErrorBox.Show(ex, "Error Exporting Project", Me)
 
         Finally
             Cursor = Cursors.Default
