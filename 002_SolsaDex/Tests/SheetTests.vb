@@ -268,10 +268,17 @@ Public Class SheetTests
                 Settings.txtPrimaryKeyColumn.Text = "Name"
                 Settings.chkPkInserts.Checked = True
                 Settings.grdMappings.SetData(1, 2, "full_name")
+                ' An emptied Null SQL cell, which the grid returns as Nothing, gives an empty NullSQL.
+                Settings.grdMappings.SetData(2, 4, Nothing)
                 Settings.DbConnectionControl1.ConnectionString = NewSource
                 Settings.DbConnectionControl1.RecordSource = "Crew"
                 Settings.chkReloadData.Checked = True
-                Settings.btnOk.PerformClick()
+                ' A source index that is not a number stops the save with its error; the dialog stays.
+                Settings.grdMappings.SetData(1, 1, "=x")
+                Assert.Equal({"Error Saving Settings"}, Answering(Sub() Settings.btnOk.PerformClick(), "OK"))
+                Assert.True(Settings.Visible)
+                Settings.grdMappings.SetData(1, 1, "Name")
+                Assert.Empty(Answering(Sub() Settings.btnOk.PerformClick(), "OK"))
 
                 Assert.Empty(Application.OpenForms.OfType(Of ManageDataSheet))
                 Assert.Equal("Staff", frm.tabMain.SelectedTab.Text)
@@ -288,6 +295,7 @@ Public Class SheetTests
                 Assert.Equal("full_name", ds.Mappings(0).TargetName)
                 Assert.True(ds.Mappings(0).UseQuotes)
                 Assert.False(ds.Mappings(1).UseQuotes)
+                Assert.Equal("", ds.Mappings(1).NullSQL)
                 ' Reloaded from the new source, with the new null text.
                 Assert.Equal(3, grd.grdData.Rows.Count)
                 Assert.Equal("Cy", grd.grdData.GetDataDisplay(1, 1))

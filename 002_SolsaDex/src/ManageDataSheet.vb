@@ -72,15 +72,15 @@ Friend Class ManageDataSheet
             DataObj.SqlTableName = txtSqlTableName.Text.Trim
             DataObj.SqlPrimaryKeyInsertable = chkPkInserts.Checked
 
-            ' The list is rebuilt from the grid. If any row throws, the Catch leaves the settings
-            ' above applied, the mappings partly rebuilt, and the dialog open.
+            ' The list is rebuilt from the grid. If any row throws, the Catch shows the error and
+            ' leaves the settings above applied, the mappings partly rebuilt, and the dialog open.
             DataObj.Mappings.Clear()
 
             'Mappings
             For i As Integer = 1 To grdMappings.Rows.Count - 1
                 'Column Mappings
-                Map = New ColumnMapping(grdMappings.GetData(i, 1).ToString, grdMappings.GetData(i, 2).ToString, grdMappings.GetCellCheck(i, 3) = C1.Win.C1FlexGrid.CheckEnum.Checked)
-                Map.NullSQL = grdMappings.GetData(i, 4).ToString.Trim
+                Map = New ColumnMapping(Convert.ToString(grdMappings.GetData(i, 1)), Convert.ToString(grdMappings.GetData(i, 2)), grdMappings.GetCellCheck(i, 3) = C1.Win.C1FlexGrid.CheckEnum.Checked)
+                Map.NullSQL = Convert.ToString(grdMappings.GetData(i, 4)).Trim
                 DataObj.Mappings.Add(Map)
             Next i
 
@@ -91,7 +91,7 @@ Friend Class ManageDataSheet
 
             Me.Close()
         Catch ex As Exception
-
+            ErrorBox.Show(ex, "Error Saving Settings", Me)
         Finally
             Me.Cursor = Cursors.Default
         End Try
